@@ -1,0 +1,189 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmAppendTable
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms requiere el siguiente procedimiento
+    ' Para modificarla, use el Diseñador de Windows Forms. 
+    ' No la modifique con el editor de código.
+    Friend WithEvents LblDesc As System.Windows.Forms.Label
+    Friend WithEvents cmbDbTable As System.Windows.Forms.ComboBox
+    Friend WithEvents lblDbRecord As System.Windows.Forms.Label
+    Public WithEvents cmdSave As System.Windows.Forms.Button
+    Public WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents DataGrid1 As System.Windows.Forms.DataGrid
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblIntegration As System.Windows.Forms.Label
+    Friend WithEvents cmbTables As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckAppend As System.Windows.Forms.CheckBox
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmAppendTable))
+        Me.LblDesc = New System.Windows.Forms.Label
+        Me.cmbDbTable = New System.Windows.Forms.ComboBox
+        Me.lblDbRecord = New System.Windows.Forms.Label
+        Me.cmdSave = New System.Windows.Forms.Button
+        Me.Button1 = New System.Windows.Forms.Button
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.DataGrid1 = New System.Windows.Forms.DataGrid
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.lblIntegration = New System.Windows.Forms.Label
+        Me.cmbTables = New System.Windows.Forms.ComboBox
+        Me.CheckAppend = New System.Windows.Forms.CheckBox
+        CType(Me.DataGrid1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'LblDesc
+        '
+        Me.LblDesc.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LblDesc.Location = New System.Drawing.Point(336, 64)
+        Me.LblDesc.Name = "LblDesc"
+        Me.LblDesc.Size = New System.Drawing.Size(320, 24)
+        Me.LblDesc.TabIndex = 102
+        '
+        'cmbDbTable
+        '
+        Me.cmbDbTable.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmbDbTable.Location = New System.Drawing.Point(176, 64)
+        Me.cmbDbTable.Name = "cmbDbTable"
+        Me.cmbDbTable.Size = New System.Drawing.Size(160, 24)
+        Me.cmbDbTable.TabIndex = 101
+        '
+        'lblDbRecord
+        '
+        Me.lblDbRecord.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblDbRecord.ForeColor = System.Drawing.Color.Navy
+        Me.lblDbRecord.Location = New System.Drawing.Point(16, 64)
+        Me.lblDbRecord.Name = "lblDbRecord"
+        Me.lblDbRecord.Size = New System.Drawing.Size(152, 24)
+        Me.lblDbRecord.TabIndex = 100
+        Me.lblDbRecord.Text = "Database Connection:"
+        Me.lblDbRecord.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'cmdSave
+        '
+        Me.cmdSave.BackColor = System.Drawing.Color.Gainsboro
+        Me.cmdSave.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdSave.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdSave.ForeColor = System.Drawing.Color.Navy
+        Me.cmdSave.Location = New System.Drawing.Point(24, 136)
+        Me.cmdSave.Name = "cmdSave"
+        Me.cmdSave.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdSave.Size = New System.Drawing.Size(272, 32)
+        Me.cmdSave.TabIndex = 99
+        Me.cmdSave.Text = "Save Append Table Properties"
+        '
+        'Button1
+        '
+        Me.Button1.BackColor = System.Drawing.Color.Gainsboro
+        Me.Button1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Button1.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button1.ForeColor = System.Drawing.Color.Navy
+        Me.Button1.Location = New System.Drawing.Point(16, 8)
+        Me.Button1.Name = "Button1"
+        Me.Button1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Button1.Size = New System.Drawing.Size(56, 32)
+        Me.Button1.TabIndex = 98
+        Me.Button1.Text = "Close"
+        '
+        'Label2
+        '
+        Me.Label2.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label2.ForeColor = System.Drawing.Color.Navy
+        Me.Label2.Location = New System.Drawing.Point(24, 176)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(352, 24)
+        Me.Label2.TabIndex = 97
+        Me.Label2.Text = "The fields type must be: varchar, integer, decimal, date"
+        '
+        'DataGrid1
+        '
+        Me.DataGrid1.DataMember = ""
+        Me.DataGrid1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid1.HeaderForeColor = System.Drawing.SystemColors.ControlText
+        Me.DataGrid1.Location = New System.Drawing.Point(24, 200)
+        Me.DataGrid1.Name = "DataGrid1"
+        Me.DataGrid1.PreferredColumnWidth = 180
+        Me.DataGrid1.RowHeaderWidth = 40
+        Me.DataGrid1.Size = New System.Drawing.Size(624, 336)
+        Me.DataGrid1.TabIndex = 94
+        '
+        'Label1
+        '
+        Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.ForeColor = System.Drawing.Color.Navy
+        Me.Label1.Location = New System.Drawing.Point(72, 96)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(88, 24)
+        Me.Label1.TabIndex = 96
+        Me.Label1.Text = "Select Table"
+        '
+        'lblIntegration
+        '
+        Me.lblIntegration.Font = New System.Drawing.Font("Arial", 15.75!, System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblIntegration.ForeColor = System.Drawing.Color.Navy
+        Me.lblIntegration.Location = New System.Drawing.Point(96, 16)
+        Me.lblIntegration.Name = "lblIntegration"
+        Me.lblIntegration.Size = New System.Drawing.Size(520, 32)
+        Me.lblIntegration.TabIndex = 95
+        Me.lblIntegration.Text = "Change Fields Types - Create Append Table"
+        '
+        'cmbTables
+        '
+        Me.cmbTables.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmbTables.Location = New System.Drawing.Point(176, 96)
+        Me.cmbTables.Name = "cmbTables"
+        Me.cmbTables.Size = New System.Drawing.Size(480, 24)
+        Me.cmbTables.TabIndex = 93
+        '
+        'CheckAppend
+        '
+        Me.CheckAppend.BackColor = System.Drawing.Color.WhiteSmoke
+        Me.CheckAppend.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CheckAppend.ForeColor = System.Drawing.Color.Navy
+        Me.CheckAppend.Location = New System.Drawing.Point(320, 144)
+        Me.CheckAppend.Name = "CheckAppend"
+        Me.CheckAppend.Size = New System.Drawing.Size(160, 24)
+        Me.CheckAppend.TabIndex = 103
+        Me.CheckAppend.Text = "Active Append Table"
+        '
+        'frmAppendTable
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.BackColor = System.Drawing.Color.WhiteSmoke
+        Me.ClientSize = New System.Drawing.Size(672, 550)
+        Me.Controls.Add(Me.CheckAppend)
+        Me.Controls.Add(Me.LblDesc)
+        Me.Controls.Add(Me.cmbDbTable)
+        Me.Controls.Add(Me.lblDbRecord)
+        Me.Controls.Add(Me.cmdSave)
+        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.DataGrid1)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblIntegration)
+        Me.Controls.Add(Me.cmbTables)
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Name = "frmAppendTable"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Fields Type and Append Table"
+        CType(Me.DataGrid1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
