@@ -1,0 +1,17 @@
+#!/bin/sh
+# Builds the parts and lays them out as an installer would, under the folders the programs
+# compute under Mono (Program Files is "" there): bin/ gets the programs, SetFiles/ the settings
+# that ship with the code, and the work folders the programs write to are made.
+set -e
+cd "$(dirname "$0")"
+dotnet build Dorvitia.sln -c Release
+for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integration" "/DorvaDex/DorvaDex Integration"; do
+  for d in bin SetFiles Log InputFiles Batch/BatchDetail Batch/BatchDB Batch/BatchTB; do
+    mkdir -p "$root/$d"
+  done
+  for p in 0*/src/bin/Release/net48; do
+    cp -f "$p"/*.exe "$root/bin/"
+    cp -f "$p"/*.dll "$root/bin/" 2>/dev/null || true
+  done
+  cp -rf SetFiles/. "$root/SetFiles/"
+done
