@@ -95,7 +95,7 @@ Partial Public Class frmCsvSettings
             VarSTY.ListName = DelimChr
             ' The "T" has already been copied into ListName above, so the real tab character is
             ' used from here on for splitting.
-            If DelimChr = "T" Then DelimChr = Chr$(9)
+            If DelimChr = "T" Then DelimChr = Chr(9)
             Dim ASearch As String
             ASearch = txtSearch.Text
             ' A blank identifier becomes ten X characters, so the fixed-width slot is never all
@@ -651,9 +651,9 @@ Partial Public Class frmCsvSettings
                 ' Prog_folder. The two must name the same folder for the copy to open.
                 FileCopy(ExcelFileOutput, RootDirectory & "\InputFiles\CSV" & CStr(XRand) & "_" & Trim(CsvFile))
                 If ExApp = "EXCEL.EXE" Then
-                    sCommand = Chr$(34) & CExePath2 & Chr$(34)
-                    sExcel = Chr$(34) & Prog_folder & _
-                        "\Dorvitia Stream\ZenneNor\InputFiles\CSV" & CStr(XRand) & "_" & Trim(CsvFile) & Chr$(34)
+                    sCommand = Chr(34) & CExePath2 & Chr(34)
+                    sExcel = Chr(34) & Prog_folder & _
+                        "\Dorvitia Stream\ZenneNor\InputFiles\CSV" & CStr(XRand) & "_" & Trim(CsvFile) & Chr(34)
                     ExcelResult = Shell(sCommand & " " & sExcel, AppWinStyle.NormalFocus)
                 Else
 

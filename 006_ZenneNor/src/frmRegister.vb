@@ -333,7 +333,7 @@ Public Class frmRegister
                         DateVar = Date.Today
                         Date1 = Trim(Month(DateVar))
                         If Len(Date1) = 1 Then Date1 = "0" & Date1
-                        Date2 = Trim(Day(DateVar))
+                        Date2 = Trim(Microsoft.VisualBasic.Day(DateVar))
                         If Len(Date2) = 1 Then Date2 = "0" & Date2
                         mYear = Year(DateVar)
                         mYear = Mid(mYear, 3)
@@ -350,7 +350,7 @@ Public Class frmRegister
                 DateVar = Date.Today
                 Date1 = Trim(Month(DateVar))
                 If Len(Date1) = 1 Then Date1 = "0" & Date1
-                Date2 = Trim(Day(DateVar))
+                Date2 = Trim(Microsoft.VisualBasic.Day(DateVar))
                 If Len(Date2) = 1 Then Date2 = "0" & Date2
                 mYear = Year(DateVar)
                 mYear = Mid(mYear, 3)

@@ -1436,7 +1436,7 @@ Friend Class frmStart
                         If Len((MonthKey)) = 1 Then
                             MonthKey = "0" & MonthKey
                         End If
-                        DayKey = Trim(CStr(Day(CDate(DateVar))))
+                        DayKey = Trim(CStr(VB.Day(CDate(DateVar))))
                         If Len((DayKey)) = 1 Then
                             DayKey = "0" & DayKey
                         End If
@@ -1475,7 +1475,7 @@ Friend Class frmStart
                 If Len((MonthKey)) = 1 Then
                     MonthKey = "0" & MonthKey
                 End If
-                DayKey = Trim(CStr(Day(CDate(DateVar))))
+                DayKey = Trim(CStr(VB.Day(CDate(DateVar))))
                 If Len((DayKey)) = 1 Then
                     DayKey = "0" & DayKey
                 End If
@@ -1947,7 +1947,7 @@ Friend Class frmStart
                         If Len((MonthKey)) = 1 Then
                             MonthKey = "0" & MonthKey
                         End If
-                        DayKey = Trim(CStr(Day(CDate(DateVar))))
+                        DayKey = Trim(CStr(VB.Day(CDate(DateVar))))
                         If Len((DayKey)) = 1 Then
                             DayKey = "0" & DayKey
                         End If
@@ -1977,7 +1977,7 @@ Friend Class frmStart
                 If Len((MonthKey)) = 1 Then
                     MonthKey = "0" & MonthKey
                 End If
-                DayKey = Trim(CStr(Day(CDate(DateVar))))
+                DayKey = Trim(CStr(VB.Day(CDate(DateVar))))
                 If Len((DayKey)) = 1 Then
                     DayKey = "0" & DayKey
                 End If

@@ -1,0 +1,40 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' The MDI parent that Sub Main runs. On load it opens the main screen, frmStart, which makes
+''' itself a child of this form's default instance.
+''' </summary>
+Friend Class frmMain
+
+	Public Sub New()
+		MyBase.New()
+		'Sub Main builds the start-up form: the first instance created is the default instance.
+		If m_vb6FormDefInstance Is Nothing Then
+			m_vb6FormDefInstance = Me
+		End If
+		'This call is required by the Windows Form Designer.
+		InitializeComponent()
+	End Sub
+#Region "Upgrade Support "
+	Private Shared m_vb6FormDefInstance As frmMain
+	Private Shared m_InitializingDefInstance As Boolean
+	Public Shared Property DefInstance() As frmMain
+		Get
+			If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
+				m_InitializingDefInstance = True
+				m_vb6FormDefInstance = New frmMain
+				m_InitializingDefInstance = False
+			End If
+			DefInstance = m_vb6FormDefInstance
+		End Get
+		Set(ByVal Value As frmMain)
+			m_vb6FormDefInstance = Value
+		End Set
+	End Property
+#End Region
+
+	Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+		frmStart.DefInstance.Show()
+	End Sub
+End Class
