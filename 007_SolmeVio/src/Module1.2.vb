@@ -1,6 +1,5 @@
 Imports Microsoft.Win32
 Imports System.Environment
-Imports System.String
 Imports System.Data
 Imports System.Xml
 Imports System.IO
