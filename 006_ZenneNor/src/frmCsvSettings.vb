@@ -620,7 +620,7 @@ Partial Public Class frmCsvSettings
     Dim TxtOrder As String
     ''' <summary>
     ''' CreateCSV produces ExcelFileOutput, which is copied to a randomly numbered name under
-    ''' InputFiles. The copy is opened with the Excel path from the registry when that file exists
+    ''' InputFiles. The copy is opened with the ExcelPath setting of FSI_Parameters when that file exists
     ''' as EXCEL.EXE, otherwise through a COM GetObject call.
     ''' </summary>
     Private Sub cmdViewCSV_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdViewCSV.Click
@@ -642,7 +642,7 @@ Partial Public Class frmCsvSettings
             CreateCSV()
             ExcelExist = True
             If ExcelExist = True Then
-                CExePath2 = GetSetting("Dorvitia Stream", "Startup", "ExcelPath")
+                CExePath2 = GetFSISetting("ExcelPath")
                 ' Dir returns only the file name part when the file exists and an empty string
                 ' otherwise, so the comparison below checks both that the file exists and its
                 ' exact name.
@@ -674,7 +674,7 @@ Partial Public Class frmCsvSettings
     End Sub
 
     ''' <summary>
-    ''' When the registry value CreateDTD is "yes", a DTD is built first. CSV_XMLBrowser is True
+    ''' When the FSI_Parameters setting CreateDTD is "yes", a DTD is built first. CSV_XMLBrowser is True
     ''' only while the XML is created and the browser form is shown, and it is cleared afterwards.
     ''' </summary>
     Private Sub cmdCSV_XML_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCSV_XML.Click
@@ -686,7 +686,7 @@ Partial Public Class frmCsvSettings
                 Exit Sub
             End If
             fWait.Show()
-            If GetSetting("Dorvitia Stream", "Startup", "CreateDTD") = "yes" Then
+            If GetFSISetting("CreateDTD") = "yes" Then
                 CreateCSV_DTD()
             End If
             CSV_XMLBrowser = True
@@ -738,7 +738,7 @@ Partial Public Class frmCsvSettings
                 Exit Sub
             End If
             fWait.Show()
-            If GetSetting("Dorvitia Stream", "Startup", "CreateDTD") = "yes" Then
+            If GetFSISetting("CreateDTD") = "yes" Then
                 CreateCSV_DTD()
             End If
             XSLTExist = True
