@@ -1,0 +1,200 @@
+Option Strict Off
+Option Explicit On
+Imports VB = Microsoft.VisualBasic
+''' <summary>
+''' Settings of a fixed-layout text report. The opened report (filex) is shown in Grid1 one
+''' character a cell; a piece of a line selected in the grid goes to frmSelection as VarSTY, and
+''' the saved selections are kept in the shared list STY.
+''' </summary>
+Partial Public Class frmSettings
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Shared instance returned by DefInstance.
+    ''' </summary>
+    Private Shared m_vb6FormDefInstance As frmSettings
+    ''' <summary>
+    ''' True only while the DefInstance getter is constructing a form.
+    ''' </summary>
+    Private Shared m_InitializingDefInstance As Boolean
+
+    Public Sub New()
+        MyBase.New()
+        If m_vb6FormDefInstance Is Nothing Then
+            If m_InitializingDefInstance Then
+                m_vb6FormDefInstance = Me
+            Else
+                Try
+                    'For the start-up form, the first instance created is the default instance.
+                    If System.Reflection.Assembly.GetExecutingAssembly.EntryPoint.DeclaringType Is Me.GetType Then
+                        m_vb6FormDefInstance = Me
+                    End If
+                Catch
+                End Try
+            End If
+        End If
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+    End Sub
+
+    Public Shared Property DefInstance() As frmSettings
+        Get
+            If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
+                m_InitializingDefInstance = True
+                m_vb6FormDefInstance = New frmSettings()
+                m_InitializingDefInstance = False
+            End If
+            DefInstance = m_vb6FormDefInstance
+        End Get
+        Set(ByVal Value As frmSettings)
+            m_vb6FormDefInstance = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Reads the report twice, as frmCsvSettings does: the first pass counts the lines and finds
+    ''' the longest to size the grid, the second puts one character per cell.
+    ''' </summary>
+    Private Sub frmSettings_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+        Dim I, J, wCol As Integer
+        Dim mRow As String
+        Try
+            If STY Is Nothing Then ReDim STY(0)
+            FileOpen(1, filex, OpenMode.Input)
+            NbrCols = 0
+            wCol = 0
+            For I = 1 To NbrRows
+                If Not (EOF(1)) Then
+                    mRow = LineInput(1)
+                    wCol = wCol + 1
+                    If Len(mRow) > NbrCols Then NbrCols = Len(mRow)
+                End If
+            Next I
+            If wCol < NbrRows Then NbrRows = wCol
+            NbrCols = NbrCols + 1
+            FileClose(1)
+            GridFormat(Grid1, NbrCols, NbrRows, Me.Width * 0.95, Me.Height * 0.8)
+            Grid1.Visible = False
+            FileOpen(1, filex, OpenMode.Input)
+            For I = 1 To NbrRows
+                mRow = LineInput(1)
+                ' A form feed at either end of a line is dropped, so page breaks do not show.
+                If VB.Right(mRow, 1) = Chr(12) Then mRow = Mid(mRow, 1, Len(mRow) - 1)
+                If VB.Left(mRow, 1) = Chr(12) Then mRow = Mid(mRow, 2)
+                With Grid1
+                    For J = 1 To Len(mRow)
+                        .Row = I
+                        .Col = J
+                        .Text = Mid(mRow, J, 1)
+                    Next J
+                End With
+            Next I
+            Grid1.Visible = True
+            FileClose(1)
+        Catch excep As Exception
+            FileClose(1)
+            MessageBox.Show(excep.ToString())
+        End Try
+    End Sub
+    Private Sub frmSettings_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Resize
+        On Error Resume Next
+    End Sub
+    ''' <summary>
+    ''' Makes Ncol+1 columns and Nrow+1 rows; row 0 numbers the character positions and column 0
+    ''' the lines (RowStatus writes the selection types there).
+    ''' </summary>
+    Public Sub GridFormat(ByRef Gridx As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef Ncol As Short, ByRef Nrow As Short, ByRef GWidth As Short, ByRef GHeight As Short)
+        Dim i As Short
+        Try
+            Gridx.set_Cols(0, Ncol + 1)
+            Gridx.Rows = Nrow + 1
+            frmSettings_Resize(Me, New System.EventArgs())
+            With Gridx
+                .Width = GWidth
+                .Height = GHeight
+                .set_ColWidth(0, 0, 1200)
+                For i = 1 To Ncol
+                    .set_ColWidth(i, 0, 200)
+                    .Col = i
+                    .Row = 0
+                    .CellFontSize = 5
+                    .Text = CStr(i)
+                Next
+                For i = 1 To Nrow
+                    .set_RowHeight(i, 200)
+                    .Col = 0
+                    .Row = i
+                    .CellAlignment = 1
+                    .CellFontSize = 7
+                    .Text = CStr(i)
+                Next
+            End With
+        Catch excep As Exception
+            MessageBox.Show(excep.ToString())
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Joins the cell texts of row Rowx from FromCol to ToCol; it moves the grid's Row and Col.
+    ''' </summary>
+    Function BuildString(ByRef Gridx As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef Rowx As Short, ByRef FromCol As Short, ByRef ToCol As Short) As String
+        Dim J As Short
+        Try
+            BuildString = ""
+            With Gridx
+                .Row = Rowx
+                For J = FromCol To ToCol
+                    .Col = J
+                    BuildString = BuildString & .Text
+                Next J
+            End With
+        Catch excep As Exception
+            MessageBox.Show(excep.ToString())
+        End Try
+    End Function
+    ''' <summary>
+    ''' The cells selected on one line become VarSTY (row, first column, length, text) and
+    ''' frmSelection opens on it.
+    ''' </summary>
+    Private Sub cmdSelection_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdSelection.Click
+        Dim FromCol, ToCol, Rowx As Short
+        Try
+            If Grid1.Row < 1 Or Grid1.Col < 1 Then
+                MsgBox("Please select a piece of a line")
+                Exit Sub
+            End If
+            Rowx = Grid1.Row
+            FromCol = Grid1.Col
+            ToCol = Grid1.ColSel
+            If ToCol < FromCol Then
+                FromCol = Grid1.ColSel
+                ToCol = Grid1.Col
+            End If
+            If FromCol < 1 Then FromCol = 1
+            VarSTY.SelType = ""
+            VarSTY.ListName = ""
+            VarSTY.NbrChar = 0
+            VarSTY.RefRows = 0
+            VarSTY.selLabel = ""
+            VarSTY.selRef = ""
+            VarSTY.OrdNbr = 0
+            VarSTY.SelRow = Rowx
+            VarSTY.SelCol = FromCol
+            VarSTY.SelLen = ToCol - FromCol + 1
+            VarSTY.SelText = BuildString(Grid1, Rowx, FromCol, ToCol)
+            frmSelection.DefInstance.Show()
+        Catch excep As Exception
+            MessageBox.Show(excep.ToString())
+        End Try
+    End Sub
+    Private Sub cmdDelChgOrd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDelChgOrd.Click
+        Dim frmDel As New frmDelChgOrd
+        frmDel.Show()
+    End Sub
+    Private Sub cmdFldOrder_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdFldOrder.Click
+        Dim frmOrd As New frmFldOrder
+        frmOrd.Show()
+    End Sub
+    Private Sub cmdClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdClose.Click
+        Me.Close()
+    End Sub
+End Class
