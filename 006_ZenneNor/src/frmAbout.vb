@@ -46,15 +46,15 @@ Public Class frmAbout
 
             Dim SysVar As String
 
-            ' Reads from the Visual Basic per-user program settings, under application "Dorvitia
-            ' Stream", section "Startup".
-            SysVar = GetSetting("Dorvitia Stream", "Startup", "User")
+            ' User and Organization come from FSI_Parameters, where frmRegister saves them; the key
+            ' from the per-user registry ("Dorvitia Stream", "Startup"), where registration saves it.
+            SysVar = GetFSISetting("User")
             lblUser.Text = SysVar
 
             SysVar = GetFSISetting("Organization")
             lblOrg.Text = SysVar
 
-            SysVar = GetFSISetting("EnterKey")
+            SysVar = GetSetting("Dorvitia Stream", "Startup", "EnterKey2")
             SysVar = (CLng(SysVar) / 13)
             lblWarning.Text = "Warning: This computer program is protected by copyright and internatioanl treaties. Unautorized reproduction or distribution of this program, or any portion of it may result in severe civil and criminal penalties, and will be prosecuted to the maximum extent posible under the law"
 

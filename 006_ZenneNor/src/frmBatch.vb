@@ -11,7 +11,6 @@ Public Class frmBatch
     ''' the batch now shown, and Save copies these into BatchLines.
     ''' </summary>
     Dim ds_temp As DataSet = New DataSet
-    Dim XML_BatchList As String = RootDirectory & "\SetFiles\BatchList.xml"
     ''' <summary>
     ''' Connection list read from XML_Connection. Column 0 of its Connections table is the name
     ''' offered in both database combos and checked on Save.

@@ -143,8 +143,7 @@ Public Class frmClientSetup
             ' folder is missing.
             NewDataset.WriteXml(RootDirectory & "\SetFiles\UsersSetup.xml")
 
-            ' Save takes the shared folder from the Crystal_Folder setting, while Publish reads
-            ' Crystal_Reports_Path.
+            ' Save and Publish take the shared folder from the Crystal_Folder setting.
             Dim SourceFile As String = GetFSISetting("Crystal_Folder")
             Dim SettingsPath As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(SourceFile & "\Settings\")
             If SettingsPath.Exists Then
@@ -168,7 +167,7 @@ Public Class frmClientSetup
             Dim SourceFile As String
             Dim DestinFile As String
             Dim MySetFiles As String
-            SourceFile = GetFSISetting("Crystal_Reports_Path")
+            SourceFile = GetFSISetting("Crystal_Folder")
             DestinFile = RootDirectory & "\SetFiles\DorvitiaSet.fss"
             MySetFiles = SourceFile & "\Settings\DorvitiaSet.fss"
 

@@ -121,6 +121,7 @@ Partial Module modMain
         FileSettings = RootDirectory & "\SetFiles\DorvitiaSet.fss"
         Certified_Reports = RootDirectory & "\SetFiles\Certified_Reports.xml"
         FSI_Parameters = RootDirectory & "\SetFiles\FSI_Parameters.xml"
+        XML_BatchList = RootDirectory & "\SetFiles\BatchList.xml"
 
         NbrRows = 150
 
