@@ -11,7 +11,7 @@ for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integr
   done
   for p in 0*/src/bin/Release/net48; do
     cp -f "$p"/*.exe "$root/bin/"
-    cp -f "$p"/*.dll "$root/bin/" 2>/dev/null || true
+    cp -f "$p"/*.dll "$p"/*.exe.config "$root/bin/" 2>/dev/null || true
   done
   cp -rf SetFiles/. "$root/SetFiles/"
 done
