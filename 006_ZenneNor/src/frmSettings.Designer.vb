@@ -24,6 +24,7 @@
         Me.cmdSelection = New System.Windows.Forms.Button
         Me.cmdDelChgOrd = New System.Windows.Forms.Button
         Me.cmdFldOrder = New System.Windows.Forms.Button
+        Me.cmdSaveSettings = New System.Windows.Forms.Button
         Me.Grid1 = New AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
         CType(Me.Grid1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -90,6 +91,19 @@
         Me.cmdFldOrder.TabIndex = 15
         Me.cmdFldOrder.Text = "Change Fields Order"
         '
+        'cmdSaveSettings
+        '
+        Me.cmdSaveSettings.BackColor = System.Drawing.Color.Gainsboro
+        Me.cmdSaveSettings.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdSaveSettings.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdSaveSettings.ForeColor = System.Drawing.Color.Navy
+        Me.cmdSaveSettings.Location = New System.Drawing.Point(520, 56)
+        Me.cmdSaveSettings.Name = "cmdSaveSettings"
+        Me.cmdSaveSettings.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdSaveSettings.Size = New System.Drawing.Size(152, 32)
+        Me.cmdSaveSettings.TabIndex = 17
+        Me.cmdSaveSettings.Text = "Save Settings"
+        '
         'Grid1
         '
         Me.Grid1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
@@ -105,6 +119,7 @@
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(936, 638)
         Me.Controls.Add(Me.Grid1)
+        Me.Controls.Add(Me.cmdSaveSettings)
         Me.Controls.Add(Me.cmdFldOrder)
         Me.Controls.Add(Me.cmdDelChgOrd)
         Me.Controls.Add(Me.cmdSelection)
@@ -121,6 +136,7 @@
     Public WithEvents cmdSelection As System.Windows.Forms.Button
     Public WithEvents cmdDelChgOrd As System.Windows.Forms.Button
     Public WithEvents cmdFldOrder As System.Windows.Forms.Button
+    Public WithEvents cmdSaveSettings As System.Windows.Forms.Button
     Public WithEvents Grid1 As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
 #End Region
 End Class
