@@ -29,7 +29,7 @@ Partial Module Module1
         Dim outcontents, incontents As String
         Dim row As DataRow
         Dim ds As DataSet = New DataSet("FSI_Connect")
-        ds.ReadXml(RootDirectory & ".\SetFiles\FSI_Connect.xml")
+        ds.ReadXml(RootDirectory & "\SetFiles\FSI_Connect.xml")
         Dim constable As DataTable = ds.Tables("Connections")
 
         row = constable.NewRow

@@ -81,7 +81,7 @@ Partial Module Module1
         Dim File_Out As String = File_In & 111
         Dim T1, T2, T3, T4 As String
         Try
-            Data.ReadXml(RootDirectory & ".\SetFiles\FS_Streamline.xml")
+            Data.ReadXml(RootDirectory & "\SetFiles\FS_Streamline.xml")
             Dim Table As DataTable
             Dim Row As DataRow
             Table = Data.Tables("Line")

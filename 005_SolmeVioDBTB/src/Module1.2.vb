@@ -7,23 +7,6 @@ Partial Module Module1
     ''' and cleanup still run. Only 8 to 10 arguments are accepted.
     ''' </summary>
     Sub Main(ByVal CmdArgs() As String)
-        Dim Seconds_Start As Long
-        Dim file_Settointegrate(50) As String
-        Dim WindowDirectory As String
-        Dim Movefile As String
-        Dim FSSettingsOutput As String
-        Dim Input_filex As String
-        Dim q As Integer
-        Dim VarInit As Boolean
-        Dim File_Name As String
-        Dim File_RunningName As String
-        Dim Flag_error As Boolean
-        Dim FS_SaveAs As String
-        Dim Table_Reports() As String
-        Dim tmp_filex1 As String
-        Dim file_exist As Boolean
-        Dim XMLReports As String
-
         ' RndVal varies the names of this run's temp copy and temp logs from run to run. Example:
         ' millisecond 499, minute 10, second 5 and Rnd 0.5 give Int(500 * 11 * 6 * 1.5) = 49500.
         ' Each factor is at least 1, so the value is never zero.
@@ -72,6 +55,29 @@ Partial Module Module1
         Finally
 
         End Try
+        Main_Run(CmdArgs)
+    End Sub
+
+    ''' <summary>
+    ''' The conversion itself, which Main runs once the licence check above has left ValidCopy set.
+    ''' </summary>
+    Sub Main_Run(ByVal CmdArgs() As String)
+        Dim Seconds_Start As Long
+        Dim file_Settointegrate(50) As String
+        Dim WindowDirectory As String
+        Dim Movefile As String
+        Dim FSSettingsOutput As String
+        Dim Input_filex As String
+        Dim q As Integer
+        Dim VarInit As Boolean
+        Dim File_Name As String
+        Dim File_RunningName As String
+        Dim Flag_error As Boolean
+        Dim FS_SaveAs As String
+        Dim Table_Reports() As String
+        Dim tmp_filex1 As String
+        Dim file_exist As Boolean
+        Dim XMLReports As String
 
 
         XML_ListOfValues = RootDirectory & "\SetFiles\ListOfValues.xml"
