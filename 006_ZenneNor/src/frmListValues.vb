@@ -140,7 +140,7 @@ Public Class frmListValues
                 End If
             Next
             ds.AcceptChanges()
-            ds.WriteXml(XML_ListOfValues)
+            ds.WriteXml(XML_ListOfValues, XmlWriteMode.WriteSchema)
             If Not cmbListVal.Items.Contains(cmbListVal.Text) Then cmbListVal.Items.Add(cmbListVal.Text)
             MsgBox("The list " & cmbListVal.Text & " has been saved")
         Catch ex As Exception
@@ -155,7 +155,7 @@ Public Class frmListValues
                 Return
             End If
             DeleteInfo()
-            ds.WriteXml(XML_ListOfValues)
+            ds.WriteXml(XML_ListOfValues, XmlWriteMode.WriteSchema)
             cmbListVal.Text = ""
             LoadListCombo()
             LoadListVal()
