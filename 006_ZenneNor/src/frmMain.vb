@@ -36,5 +36,9 @@ Friend Class frmMain
 
 	Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		frmStart.DefInstance.Show()
+		' Mono shows no menu of a maximized MDI child, so the main screen is laid over the whole
+		' client area as a normal window: its menus then show in this form's menu bar.
+		frmStart.DefInstance.WindowState = System.Windows.Forms.FormWindowState.Normal
+		frmStart.DefInstance.Bounds = New System.Drawing.Rectangle(0, 0, Me.ClientSize.Width - 4, Me.ClientSize.Height - 4)
 	End Sub
 End Class
