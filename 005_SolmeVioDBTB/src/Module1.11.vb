@@ -130,10 +130,10 @@ Partial Module Module1
                 If Mid(dupl_mt, Len(dupl_mt), 1) = "," Then dupl_mt = Mid(dupl_mt, 1, Len(dupl_mt) - 1)
             End If
             If oSourceFolderInfo.Exists Then data_set.Dispose()
-            For cv_i = 1 To UBound(DDet, 1)
+            For cv_i = 0 To UBound(DDet, 1)
                 If DDet(cv_i) = "varchar" Then DDet(cv_i) = "String"
                 If DDet(cv_i) = "integer" Then DDet(cv_i) = "Integer"
-                If DDet(cv_i) = "decimal" Then DDet(cv_i) = "Double"
+                If DDet(cv_i) = "decimal" Or DDet(cv_i) = "Decimal" Then DDet(cv_i) = "Double"
                 If DDet(cv_i) = "date" Then DDet(cv_i) = "Date"
             Next cv_i
             SR_Table = New XmlTextReader(XMLFileOutput)
