@@ -15,3 +15,7 @@ for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integr
   done
   cp -rf SetFiles/. "$root/SetFiles/"
 done
+# The conversion records database that SetFiles/FSI_Connection.xml names (tables of SetFiles/FSI_Database.sql),
+# made once: a later install keeps its rows.
+db="/Dorvitia Stream/Dorvitia Stream Integration/SetFiles/FSI_Records.db"
+[ -f "$db" ] || isql -b -k "Driver=SQLite3;Database=$db" < SetFiles/FSI_Database.sql > /dev/null

@@ -17,7 +17,7 @@ Partial Module Module1
             ' The working copy sits beside the input with a suffix appended to the full name; it
             ' is copied back over File_In and deleted after each pass.
             File_OUT = File_In & 111
-            ds_Line.ReadXml(RootDirectory + ".\SetFiles\FS_Streamline.xml")
+            ds_Line.ReadXml(RootDirectory + "\SetFiles\FS_Streamline.xml")
             Dim dt6 As DataTable = ds_Line.Tables("Line")
             Dim dr6 As DataRow = dt6.NewRow
             For Each dr6 In dt6.Rows

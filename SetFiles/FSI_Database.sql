@@ -1,0 +1,2 @@
+CREATE TABLE fileslist ([ID] integer primary key autoincrement, [date] datetime, infilename varchar(255), infilepath varchar(255), infileload memo, outfiletype varchar(255), outfilename varchar(255), outfilepath varchar(255), outfileload memo)
+CREATE TABLE fsidoc (fs_date datetime, doc_name varchar(255), doc_nbr varchar(255), addr_code varchar(255), load_type varchar(255), file_dataset memo, file_load memo, fs_field1 varchar(255), fs_field2 varchar(255), fs_field3 varchar(255), fs_field4 varchar(255), fs_field5 varchar(255))
