@@ -46,7 +46,7 @@ Public Class SolmeVioDBTBTests
         Dim t As DataTable = ds.Tables("Connections")
         If t Is Nothing Then
             t = ds.Tables.Add("Connections")
-            For Each c As String In {"Connection_Name", "Connection_Desc", "Encrypted", "Connection_String"}
+            For Each c As String In {"Connection_Name", "Description", "Encrypted", "Connection_String"}
                 t.Columns.Add(c)
             Next
         End If
