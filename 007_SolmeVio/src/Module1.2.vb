@@ -32,41 +32,7 @@ Partial Module Module1
         ' args(7)    Input File:          DelInput or MoveInput (optional)
         ' args(8)    Move Files to:       Path (a dir) - optional
 
-        Dim i As Short
-        Dim idx As Integer
-        Dim x As Integer
-        ' Holds the first 50 lines of the working copy in slots 1 to 50, and slot 0 is never
-        ' filled. Settings rows index it directly by line number, and the warning page reuses
-        ' slots 1 to 40 as its sample.
-        Dim s1line(50) As String
-        Dim ST1() As SelSt
-        Dim MyDSTTitle As SelSt
-        Dim TitlePivot As String
-        Dim ddd As String
-        Dim MyInput As String
-        Dim MySet As String
-        Dim MySAVEAS As String
-        Dim MyDelInput As String
-        Dim MyMoveInput As String
-        Dim go_on As Boolean
-        Dim RunFileDel As Boolean
-
-        ' Prog_folder first gets a number and is then overwritten with the path GetFolderPath
-        ' returns for that special-folder value. Every log, settings and temp path below is built
-        ' under RootDirectory from it.
-        Prog_folder = 38
-        Prog_folder = System.Environment.GetFolderPath(Prog_folder)
-        RootDirectory = Prog_folder & "\Dorvitia Stream\Dorvitia Stream Integration"
-
-        LogRuntimeMain = RootDirectory & "\Log\FSI_Runtime.log"
-        ' RndVal is only assigned further down, so this name takes whatever RndVal holds at this
-        ' moment. LogTemp and tmp_filex are built after the assignment and get this run's fresh
-        ' value. Moving this line changes which runtime log file the run writes to.
-        LogRuntime = RootDirectory & "\Log\Temp_Runtime_logfile" & RndVal
-        FSI_Parameters = RootDirectory & "\SetFiles\FSI_Parameters.xml"
-        Dim tPivot As Boolean
-        Dim RepStart As String
-        Dim ExistOut As Boolean
+        Call Set_Paths()
         ' Edition and registration checks. A client edition or an invalid copy ends the run before
         ' any input file is touched, and a register note is appended when logging is on. Any
         ' exception in this block is swallowed and the run carries on.
@@ -96,6 +62,56 @@ Partial Module Module1
             End If
         Catch excSyst As Exception
         End Try
+        Call Run_Conversion(CmdArgs)
+    End Sub
+
+    ''' <summary>
+    ''' The root folder of the programs and the log and settings files built under it; Main sets
+    ''' them before the checks, which read the settings.
+    ''' </summary>
+    Sub Set_Paths()
+        ' Prog_folder first gets a number and is then overwritten with the path GetFolderPath
+        ' returns for that special-folder value. Every log, settings and temp path below is built
+        ' under RootDirectory from it.
+        Prog_folder = 38
+        Prog_folder = System.Environment.GetFolderPath(Prog_folder)
+        RootDirectory = Prog_folder & "\Dorvitia Stream\Dorvitia Stream Integration"
+
+        LogRuntimeMain = RootDirectory & "\Log\FSI_Runtime.log"
+        ' RndVal is only assigned further down, so this name takes whatever RndVal holds at this
+        ' moment. LogTemp and tmp_filex are built after the assignment and get this run's fresh
+        ' value. Moving this line changes which runtime log file the run writes to.
+        LogRuntime = RootDirectory & "\Log\Temp_Runtime_logfile" & RndVal
+        FSI_Parameters = RootDirectory & "\SetFiles\FSI_Parameters.xml"
+    End Sub
+
+    ''' <summary>
+    ''' What Main runs once the edition and registration checks have passed: the argument checks,
+    ''' the run guards, the conversion, logging and the fate of the input file.
+    ''' </summary>
+    Sub Run_Conversion(ByVal CmdArgs() As String)
+        Dim i As Short
+        Dim idx As Integer
+        Dim x As Integer
+        ' Holds the first 50 lines of the working copy in slots 1 to 50, and slot 0 is never
+        ' filled. Settings rows index it directly by line number, and the warning page reuses
+        ' slots 1 to 40 as its sample.
+        Dim s1line(50) As String
+        Dim ST1() As SelSt
+        Dim MyDSTTitle As SelSt
+        Dim TitlePivot As String
+        Dim ddd As String
+        Dim MyInput As String
+        Dim MySet As String
+        Dim MySAVEAS As String
+        Dim MyDelInput As String
+        Dim MyMoveInput As String
+        Dim go_on As Boolean
+        Dim RunFileDel As Boolean
+
+        Dim tPivot As Boolean
+        Dim RepStart As String
+        Dim ExistOut As Boolean
 
         ' Builds a per-run number for temp and warning file names from the clock and Rnd. Example:
         ' millisecond 499, minute 9, second 29 and Rnd 0.5 give Int(500 × 10 × 30 × 1.5) = 225000.
