@@ -95,7 +95,7 @@ Partial Public Class frmCsvSettings
             VarSTY.ListName = DelimChr
             ' The "T" has already been copied into ListName above, so the real tab character is
             ' used from here on for splitting.
-            If DelimChr = "T" Then DelimChr = Chr$(9)
+            If DelimChr = "T" Then DelimChr = Chr(9)
             Dim ASearch As String
             ASearch = txtSearch.Text
             ' A blank identifier becomes ten X characters, so the fixed-width slot is never all
@@ -620,7 +620,7 @@ Partial Public Class frmCsvSettings
     Dim TxtOrder As String
     ''' <summary>
     ''' CreateCSV produces ExcelFileOutput, which is copied to a randomly numbered name under
-    ''' InputFiles. The copy is opened with the Excel path from the registry when that file exists
+    ''' InputFiles. The copy is opened with the ExcelPath setting of FSI_Parameters when that file exists
     ''' as EXCEL.EXE, otherwise through a COM GetObject call.
     ''' </summary>
     Private Sub cmdViewCSV_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdViewCSV.Click
@@ -642,7 +642,7 @@ Partial Public Class frmCsvSettings
             CreateCSV()
             ExcelExist = True
             If ExcelExist = True Then
-                CExePath2 = GetSetting("Dorvitia Stream", "Startup", "ExcelPath")
+                CExePath2 = GetFSISetting("ExcelPath")
                 ' Dir returns only the file name part when the file exists and an empty string
                 ' otherwise, so the comparison below checks both that the file exists and its
                 ' exact name.
@@ -651,9 +651,9 @@ Partial Public Class frmCsvSettings
                 ' Prog_folder. The two must name the same folder for the copy to open.
                 FileCopy(ExcelFileOutput, RootDirectory & "\InputFiles\CSV" & CStr(XRand) & "_" & Trim(CsvFile))
                 If ExApp = "EXCEL.EXE" Then
-                    sCommand = Chr$(34) & CExePath2 & Chr$(34)
-                    sExcel = Chr$(34) & Prog_folder & _
-                        "\Dorvitia Stream\ZenneNor\InputFiles\CSV" & CStr(XRand) & "_" & Trim(CsvFile) & Chr$(34)
+                    sCommand = Chr(34) & CExePath2 & Chr(34)
+                    sExcel = Chr(34) & Prog_folder & _
+                        "\Dorvitia Stream\ZenneNor\InputFiles\CSV" & CStr(XRand) & "_" & Trim(CsvFile) & Chr(34)
                     ExcelResult = Shell(sCommand & " " & sExcel, AppWinStyle.NormalFocus)
                 Else
 
@@ -674,7 +674,7 @@ Partial Public Class frmCsvSettings
     End Sub
 
     ''' <summary>
-    ''' When the registry value CreateDTD is "yes", a DTD is built first. CSV_XMLBrowser is True
+    ''' When the FSI_Parameters setting CreateDTD is "yes", a DTD is built first. CSV_XMLBrowser is True
     ''' only while the XML is created and the browser form is shown, and it is cleared afterwards.
     ''' </summary>
     Private Sub cmdCSV_XML_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCSV_XML.Click
@@ -686,7 +686,7 @@ Partial Public Class frmCsvSettings
                 Exit Sub
             End If
             fWait.Show()
-            If GetSetting("Dorvitia Stream", "Startup", "CreateDTD") = "yes" Then
+            If GetFSISetting("CreateDTD") = "yes" Then
                 CreateCSV_DTD()
             End If
             CSV_XMLBrowser = True
@@ -738,7 +738,7 @@ Partial Public Class frmCsvSettings
                 Exit Sub
             End If
             fWait.Show()
-            If GetSetting("Dorvitia Stream", "Startup", "CreateDTD") = "yes" Then
+            If GetFSISetting("CreateDTD") = "yes" Then
                 CreateCSV_DTD()
             End If
             XSLTExist = True
