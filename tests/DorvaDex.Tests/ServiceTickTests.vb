@@ -1,0 +1,63 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' Runs DorvaDex's timer ticks on Running_ markers made here in the InputFiles folder the service
+' computes under Mono. The tick Shells "C:\Program Files\DorvaDex\DorvaDex Integration\Batch\
+' Batch_FS_Service.bat", which Mono finds under a folder named C: in the working folder: the test
+' works in its own folder and puts an executable #!/bin/sh script there (no cmd.exe runs a .bat),
+' which leaves a "started" file. The 30-second interval is shortened so the ticks come quickly.
+Public Class ServiceTickTests
+    Const Inputs As String = "/DorvaDex/DorvaDex Integration/InputFiles"
+    Const Work As String = "/tmp/dorvadex_test"
+
+    Private Sub Marker(name As String, hoursOld As Integer)
+        File.WriteAllText(Inputs & "/" & name, "")
+        File.SetLastWriteTime(Inputs & "/" & name, Now.AddHours(-hoursOld))
+    End Sub
+
+    Private Function WaitFor(cond As Func(Of Boolean)) As Boolean
+        For i As Integer = 1 To 100
+            If cond() Then Return True
+            Threading.Thread.Sleep(100)
+        Next
+        Return cond()
+    End Function
+
+    <Fact>
+    Public Sub TickDeletesOldMarkersAndStartsTheBatchUnderThreeLeft()
+        Directory.CreateDirectory(Inputs)
+        For Each f As String In Directory.GetFiles(Inputs, "Running_*")
+            File.Delete(f)
+        Next
+        Marker("Running_dvx_old.txt", 5)
+        Marker("Running_dvx_a.txt", 1)
+        Marker("Running_dvx_b.txt", 0)
+        Marker("Running_dvx_c.txt", 0)
+        If Directory.Exists(Work) Then Directory.Delete(Work, True)
+        Dim batch As String = Work & "/C:/Program Files/DorvaDex/DorvaDex Integration/Batch"
+        Directory.CreateDirectory(batch)
+        File.WriteAllText(batch & "/Batch_FS_Service.bat", "#!/bin/sh" & vbLf & "touch " & Work & "/started" & vbLf)
+        Process.Start("chmod", "+x """ & batch & "/Batch_FS_Service.bat""").WaitForExit()
+        Dim keep As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Work
+        Dim svc As New DorvaDex.Service1
+        Try
+            ' Three markers left after the old one goes: nothing starts.
+            svc.Timer1.Interval = 300
+            Assert.True(WaitFor(Function() Not File.Exists(Inputs & "/Running_dvx_old.txt")))
+            svc.Timer1.Enabled = False
+            Threading.Thread.Sleep(1000)
+            Assert.False(File.Exists(Work & "/started"))
+
+            ' Two left: the batch starts, the newer markers stay.
+            File.Delete(Inputs & "/Running_dvx_c.txt")
+            svc.Timer1.Enabled = True
+            Assert.True(WaitFor(Function() File.Exists(Work & "/started")))
+            svc.Timer1.Enabled = False
+            Assert.True(File.Exists(Inputs & "/Running_dvx_a.txt"))
+            Assert.True(File.Exists(Inputs & "/Running_dvx_b.txt"))
+        Finally
+            svc.Dispose()
+            Environment.CurrentDirectory = keep
+        End Try
+    End Sub
+End Class
