@@ -65,6 +65,14 @@ Partial Module Module1
             End If
         Catch ex As Exception
         End Try
+        Main_Run(CmdArgs)
+    End Sub
+
+    ''' <summary>
+    ''' The conversion itself, which Main runs once the licence check above has let the copy
+    ''' through; CmdArgs as for Main.
+    ''' </summary>
+    Sub Main_Run(ByVal CmdArgs() As String)
 
         ' \\ Creation of LogFile's Variables
         FileExtend = "_" & DateTime.Now.Year & "_" & DateTime.Now.Month & "_" & DateTime.Now.Day & "_" & _

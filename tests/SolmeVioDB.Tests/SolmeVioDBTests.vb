@@ -1,19 +1,37 @@
-Imports System.Reflection
 Imports M = SolmeVio_DB.Module1
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' SolmeVio_DB's Main stops at the licence check on this machine, so the tests begin behind it: they
-' set the globals Main sets from its arguments and call the database routines Main calls after a
-' conversion, on a SQLite database made here from the shipped SetFiles/FSI_Database.sql and named
-' by a copy of the shipped SetFiles/FSI_Connection.xml.
+''' <summary>
+''' Runs, in an application domain of its own (Module1 keeps its state as one run of the program
+''' would), what SolmeVio_DB's Main runs once its licence check has passed (the check fails on this
+''' machine): the paths Main sets first, the GenerateLog flag the check leaves, then Main_Run.
+''' </summary>
+Public Class Runner
+    Inherits MarshalByRefObject
+
+    Public Sub Run(ByVal root As String, ByVal args() As String)
+        M.RootDirectory = root
+        M.LogRuntimeMain = root & "\Log\FSI_Runtime_DB.log"
+        M.LogRuntime = root & "\Log\TempDB_logfile1"
+        M.FSI_Parameters = root & "\SetFiles\FSI_Parameters.xml"
+        M.GenerateLog = True
+        M.Main_Run(args)
+    End Sub
+End Class
+
+''' <summary>
+''' Each database job on a small text report and settings file made here, in a root of the test's
+''' own holding the shipped FSI_Parameters.xml, a SQLite database made from the shipped
+''' FSI_Database.sql, and a copy of the shipped FSI_Connection.xml whose file path points at it.
+''' </summary>
 Public Class SolmeVioDBTests
     Const Root As String = "/tmp/SolmeVioDB.Tests"
     Const Odbc As String = "Driver=SQLite3;Database=" & Root & "/records.db"
 
     Public Sub New()
         If Directory.Exists(Root) Then Directory.Delete(Root, True)
-        For Each d As String In {"SetFiles", "Log", "InputFiles", "out"}
+        For Each d As String In {"SetFiles", "Log", "InputFiles", "in", "out"}
             Directory.CreateDirectory(Root & "/" & d)
         Next
         Dim shipped As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetFiles") & "/"
@@ -23,24 +41,24 @@ Public Class SolmeVioDBTests
                 If sql.Trim <> "" Then Call New OdbcCommand(sql, con).ExecuteNonQuery()
             Next
         End Using
+        File.Copy(shipped & "FSI_Parameters.xml", Root & "/SetFiles/FSI_Parameters.xml")
         Dim conns As New DataSet("FSI_Connections")
         conns.ReadXml(shipped & "FSI_Connection.xml")
         conns.Tables("Connections").Rows(0)(3) = "Provider=MSDASQL;" & Odbc
         conns.WriteXml(Root & "/SetFiles/FSI_Connection.xml")
-        File.WriteAllText(Root & "/InputFiles/tmp_filex1", "SALES REPORT" & vbCrLf & "North  12" & vbCrLf)
-        M.RootDirectory = Root
-        M.LogRuntime = Root & "\Log\TempDB_logfile1"
-        M.GenerateLog = True
-        M.save_doc = Nothing
-        SetConnectCode(conns.Tables("Connections").Rows(0)(0))
     End Sub
 
-    ' Connect_Code is private: Main sets it from argument 7.
-    Private Shared Sub SetConnectCode(code As String)
-        GetType(M).GetField("Connect_Code", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, code)
+    Private Shared Sub Convert(ByVal ParamArray args() As String)
+        Dim d As AppDomain = AppDomain.CreateDomain("SolmeVio_DB", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            Dim r As Runner = CType(d.CreateInstanceAndUnwrap(GetType(Runner).Assembly.FullName, GetType(Runner).FullName), Runner)
+            r.Run(Root, args)
+        Finally
+            AppDomain.Unload(d)
+        End Try
     End Sub
 
-    Private Shared Function Rows(sql As String) As DataTable
+    Private Shared Function Rows(ByVal sql As String) As DataTable
         Dim dt As New DataTable
         Using con As New OdbcConnection(Odbc)
             Call New OdbcDataAdapter(sql, con).Fill(dt)
@@ -48,96 +66,104 @@ Public Class SolmeVioDBTests
         Return dt
     End Function
 
+    Shared ReadOnly Report As String = String.Join(vbCrLf, {
+        "SALES REPORT".PadRight(40) & "Page: 1", "Customer: ACME LTD", "Invoice:  INV-7", "",
+        "Item".PadRight(10) & "Description".PadRight(20) & "Qty".PadLeft(5) & "Amount".PadLeft(11),
+        "A100".PadRight(10) & "Widget".PadRight(20) & "2".PadLeft(5) & "10.50".PadLeft(11),
+        "B200".PadRight(10) & "Gadget".PadRight(20) & "1".PadLeft(5) & "5.25".PadLeft(11), "",
+        "TOTAL".PadRight(35) & "15.75".PadLeft(10), ""})
+
+    ''' <summary>
+    ''' Writes the report (last written an hour ago, so the in-use wait is skipped) and its
+    ''' settings; the heading values get the labels given.
+    ''' </summary>
+    Private Shared Sub Files(ByVal customerLabel As String, ByVal invoiceLabel As String)
+        File.WriteAllText(Root & "/in/sales.txt", Report)
+        File.SetLastWriteTime(Root & "/in/sales.txt", Now.AddHours(-1))
+        Dim ds As New DataSet("Settings_XML")
+        Dim t As DataTable = ds.Tables.Add("Settings_Row")
+        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
+                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
+            t.Columns.Add(c)
+        Next
+        Dim key As String = "SALES REPORT"
+        t.Rows.Add(key, "", "Title", key, "1", "1", "12", "0", "Sales", "", "", "0", "0")
+        t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "HeaderRef", "", "2", "11", "20", "0", customerLabel, "", "", "0", "1")
+        t.Rows.Add(key, "", "HeaderRef", "", "3", "11", "10", "0", invoiceLabel, "", "", "1", "2")
+        t.Rows.Add(key, "", "DetailPivot", ".", "6", "44", "1", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "DetailColumn", "", "6", "1", "10", "0", "Item", "", "", "0", "3")
+        t.Rows.Add(key, "", "DetailColumn", "", "6", "11", "20", "0", "Description", "", "", "0", "4")
+        t.Rows.Add(key, "", "DetailColumn", "", "6", "31", "5", "0", "Qty", "", "", "0", "5")
+        t.Rows.Add(key, "", "DetailColumn", "", "6", "36", "11", "0", "Amount", "", "", "0", "6")
+        t.Rows.Add(key, "", "FooterPivot", "TOTAL", "9", "1", "5", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "FooterRef", "", "9", "36", "10", "0", "Total", "", "", "0", "7")
+        ds.WriteXml(Root & "/sales_settings.xml")
+    End Sub
+
+    Private Shared Function Args(ByVal type As String, ByVal code As String) As String()
+        Return {type, Root & "\in\sales.txt", Root & "\sales_settings.xml", Root & "\out", "", "", "", code}
+    End Function
+
     <Fact>
     Public Sub CsvConversionAddsFileslistRow()
-        File.WriteAllText(Root & "/out/Sales.csv", "Region;Amount" & vbCrLf & "North;12" & vbCrLf)
-        M.DB_Export("CSV", Root & "\InputFiles\tmp_filex1", Root & "\out\Sales.csv")
+        Files("Customer", "Invoice")
+        Convert(Args("CSV", "FSI_DB"))
 
-        Dim dt As DataTable = Rows("SELECT infilename, infilepath, infileload, outfiletype, outfilename, outfilepath, outfileload FROM fileslist")
+        Dim dt As DataTable = Rows("SELECT infilepath, infileload, outfiletype, outfilename, outfilepath, outfileload FROM fileslist")
         Assert.Equal(1, dt.Rows.Count)
-        Assert.Equal({"tmp_filex1", Root & "\InputFiles", "SALES REPORT" & vbCrLf & "North  12" & vbCrLf, "CSV", "Sales.csv", Root & "\out",
-                      "Region;Amount" & vbCrLf & "North;12" & vbCrLf}, dt.Rows(0).ItemArray)
+        Dim r As DataRow = dt.Rows(0)
+        Assert.Equal({Root & "\InputFiles", "CSV", Root & "\out"}, {r("infilepath"), r("outfiletype"), r("outfilepath")})
+        Assert.Contains("Customer: ACME LTD", CStr(r("infileload")))
+        Assert.Equal(File.ReadAllText(Root & "/out/" & CStr(r("outfilename"))), r("outfileload"))
+        Assert.Contains("Widget", CStr(r("outfileload")))
     End Sub
 
     <Fact>
     Public Sub XmlConversionStoresDocumentWithHeadingLabels()
-        Dim xml As String = "<?xml version=""1.0"" standalone=""yes""?>" & vbCrLf & "<report>" & vbCrLf & "     <subreport>" & vbCrLf &
-            "          <heading>" & vbCrLf &
-            "               <Invoice_Lbl>Invoice</Invoice_Lbl>" & vbCrLf & "               <Invoice>1001</Invoice>" & vbCrLf &
-            "               <Customer_Lbl>Customer</Customer_Lbl>" & vbCrLf & "               <Customer>ACME</Customer>" & vbCrLf &
-            "               <Region_Lbl>Region</Region_Lbl>" & vbCrLf & "               <Region>North</Region>" & vbCrLf &
-            "          </heading>" & vbCrLf & "          <detail_labels>" & vbCrLf & "               <Item_Lbl>Item</Item_Lbl>" & vbCrLf &
-            "          </detail_labels>" & vbCrLf & "     </subreport>" & vbCrLf & "</report>" & vbCrLf
-        File.WriteAllText(Root & "/out/Sales.v1.xml", xml)
-        M.DB_XML_Reports("XML", Root & "\InputFiles\tmp_filex1", Root & "\out\Sales.v1.xml")
+        Files("Customer", "Invoice")
+        Convert(Args("XML", "FSI_DB"))
 
-        Dim dt As DataTable = Rows("SELECT doc_name, doc_nbr, addr_code, file_load, fs_field1, fs_field2, fs_field3 FROM fsidoc")
+        Dim dt As DataTable = Rows("SELECT doc_name, doc_nbr, file_load, fs_field1 FROM fsidoc")
         Assert.Equal(1, dt.Rows.Count)
         Dim r As DataRow = dt.Rows(0)
-        Assert.Equal("Sales", r("doc_name"))
+        Assert.Equal("SALES REPORT Sales", r("doc_name"))
         Assert.StartsWith("ID_" & Now.Year & "_", CStr(r("doc_nbr")))
-        Assert.Equal(xml, r("file_load"))
-        Assert.Equal({"Customer", "Region", ""}, {r("fs_field1"), r("fs_field2"), r("fs_field3")})
-    End Sub
-
-    ' The Save_As path: save_doc is argument 6, the output holds two documents.
-    <Fact>
-    Public Sub DatasetConversionWithDocumentNumbersStoresOneRowPerDocument()
-        Dim ds As New DataSet("NewDataSet")
-        Dim h As DataTable = ds.Tables.Add("HeaderTable")
-        h.Columns.Add("Header_ID", GetType(Integer))
-        For Each c As String In {"doc_nbr", "addr_code", "fs_field1"}
-            h.Columns.Add(c)
-        Next
-        h.Rows.Add(1, "D1", "C9", "North")
-        h.Rows.Add(2, "D2", "C7", "South")
-        Dim d As DataTable = ds.Tables.Add("DetailTable")
-        d.Columns.Add("Detail_ID", GetType(Integer))
-        d.Columns.Add("Item")
-        d.Rows.Add(1, "bolts")
-        d.Rows.Add(2, "nuts")
-        Dim f As DataTable = ds.Tables.Add("FooterTable")
-        f.Columns.Add("Footer_ID", GetType(Integer))
-        f.Columns.Add("Total")
-        f.Rows.Add(1, "10")
-        f.Rows.Add(2, "20")
-        ds.WriteXml(Root & "/out/Sales.xml", XmlWriteMode.WriteSchema)
-        M.save_doc = "Sales.xml"
-        M.DB_XML_DATASET_Export("DATASET", Root & "\InputFiles\tmp_filex1", Root & "\out\Sales.xml")
-
-        Dim dt As DataTable = Rows("SELECT doc_name, doc_nbr, addr_code, load_type, fs_field1, file_dataset FROM fsidoc ORDER BY doc_nbr")
-        Assert.Equal(2, dt.Rows.Count)
-        Assert.Equal({"Sales", "D1", "C9", "DATASET", "North"}, dt.Rows(0).ItemArray.Take(5).ToArray())
-        Assert.Equal({"Sales", "D2", "C7", "DATASET", "South"}, dt.Rows(1).ItemArray.Take(5).ToArray())
-        Assert.Contains("<Item>bolts</Item>", CStr(dt.Rows(0)("file_dataset")))
-        Assert.DoesNotContain("nuts", CStr(dt.Rows(0)("file_dataset")))
-        Assert.Contains("<Total>20</Total>", CStr(dt.Rows(1)("file_dataset")))
+        Assert.Contains("<Customer>ACME LTD</Customer>", CStr(r("file_load")))
+        Assert.Equal("Invoice", r("fs_field1"))
     End Sub
 
     <Fact>
-    Public Sub DatasetConversionWithoutDocumentNumbersAddsFileslistRow()
-        Dim ds As New DataSet("NewDataSet")
-        Dim h As DataTable = ds.Tables.Add("HeaderTable")
-        h.Columns.Add("Header_ID", GetType(Integer))
-        h.Columns.Add("Region")
-        h.Rows.Add(1, "North")
-        ds.WriteXml(Root & "/out/Regions.xml", XmlWriteMode.WriteSchema)
-        M.DB_XML_DATASET_Export("DATASET", Root & "\InputFiles\tmp_filex1", Root & "\out\Regions.xml")
+    Public Sub DatasetConversionWithDocumentNumberStoresDocumentRow()
+        Files("addr_code", "doc_nbr")
+        Convert(Args("DATASET", "FSI_DB"))
 
-        Dim dt As DataTable = Rows("SELECT infilename, infilepath, infileload, outfiletype, outfilename, outfilepath FROM fileslist")
+        Dim dt As DataTable = Rows("SELECT doc_nbr, addr_code, load_type, file_dataset FROM fsidoc")
         Assert.Equal(1, dt.Rows.Count)
-        Assert.Equal({"tmp_filex1", Root & "\InputFiles", "SALES REPORT" & vbCrLf & "North  12" & vbCrLf, "DATASET", "Regions.xml", Root & "\out"},
-                     dt.Rows(0).ItemArray)
+        Dim r As DataRow = dt.Rows(0)
+        Assert.Equal({"INV-7", "ACME LTD", "DATASET"}, {r("doc_nbr"), r("addr_code"), r("load_type")})
+        Assert.Contains("Gadget", CStr(r("file_dataset")))
+        Assert.Equal(0, Rows("SELECT * FROM fileslist").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DatasetConversionWithoutDocumentNumberAddsFileslistRow()
+        Files("Customer", "Invoice")
+        Convert(Args("DATASET", "FSI_DB"))
+
+        Dim dt As DataTable = Rows("SELECT infileload, outfiletype, outfilepath FROM fileslist")
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal({"DATASET", Root & "\out"}, {dt.Rows(0)("outfiletype"), dt.Rows(0)("outfilepath")})
+        Assert.Contains("Customer: ACME LTD", CStr(dt.Rows(0)("infileload")))
         Assert.Equal(0, Rows("SELECT * FROM fsidoc").Rows.Count)
     End Sub
 
     <Fact>
     Public Sub UnknownConnectionCodeIsLoggedAndNothingWritten()
-        File.WriteAllText(Root & "/out/Sales.csv", "Region;Amount" & vbCrLf)
-        SetConnectCode("NO_SUCH_CODE")
-        M.DB_Export("CSV", Root & "\InputFiles\tmp_filex1", Root & "\out\Sales.csv")
+        Files("Customer", "Invoice")
+        Convert(Args("CSV", "NO_SUCH_CODE"))
 
-        Assert.Contains("DB_Export 2", File.ReadAllText(Root & "/Log/TempDB_logfile1"))
+        Assert.Contains("DB_Export 2", File.ReadAllText(Root & "/Log/FSI_Runtime_DB.log"))
         Assert.Equal(0, Rows("SELECT * FROM fileslist").Rows.Count)
     End Sub
 End Class
