@@ -168,7 +168,7 @@ Module Module1
 
             ' PageLines columns are read by position: 1 is the page key, 3 is the file pattern, 4
             ' is the folder, 7 is the page colour and 8 is the page title.
-            ds_batch.ReadXml(RootDirectory & ".\SetFiles\HtmlPages.xml")
+            ds_batch.ReadXml(RootDirectory & "\SetFiles\HtmlPages.xml")
 
             Dim PagesList As DataTable = ds_batch.Tables("PageLines")
             Dim PagesListRow As DataRow
@@ -268,19 +268,19 @@ Module Module1
                 ' data file name.
                 StrMessage = StrMessage & " """ & DirFile & """"
                 StrMessage = StrMessage & " """ & RootDirectory & "\SetFiles\FSI_Log_Dir.xml"""
-                StrMessage = StrMessage & " """ & RootDirectory & ".\InputFiles"" """""
+                StrMessage = StrMessage & " """ & RootDirectory & "\InputFiles"" """""
                 StrMessage = StrMessage & " ""Save_As"""
                 ' Any old data file with this name is deleted before the tool runs, so if the file
                 ' exists afterwards, this run's tool wrote it.
                 StrMessage = StrMessage & " """ & DirFileXML & """"
                 '
-                Dim NewFile As New FileInfo(RootDirectory & ".\InputFiles\" & DirFileXML)
+                Dim NewFile As New FileInfo(RootDirectory & "\InputFiles\" & DirFileXML)
                 '
                 '  File already exist
                 '
                 If NewFile.Exists Then
                     '
-                    Kill(RootDirectory & ".\InputFiles\" & DirFileXML)
+                    Kill(RootDirectory & "\InputFiles\" & DirFileXML)
                     '
                 End If
                 '
@@ -288,7 +288,7 @@ Module Module1
                     '
                     Shell(StrMessage, AppWinStyle.MinimizedFocus, True, 100000)
                     '
-                    Dim NewFileXML As New FileInfo(RootDirectory & ".\InputFiles\" & DirFileXML)
+                    Dim NewFileXML As New FileInfo(RootDirectory & "\InputFiles\" & DirFileXML)
                     '
                     If NewFileXML.Exists = False Then
                         '
@@ -330,7 +330,7 @@ Module Module1
                         '
                     Else
                         '
-                        ds.ReadXml(RootDirectory & ".\InputFiles\" & DirFileXML)
+                        ds.ReadXml(RootDirectory & "\InputFiles\" & DirFileXML)
                         '
                         Dim Del_Content As DataTable = ds.Tables("DetailTable")
                         Dim Del_Row As DataRow
@@ -423,13 +423,13 @@ Module Module1
                     End If
                 End If
                 '
-                Dim NewFileXML1 As New FileInfo(RootDirectory & ".\InputFiles\" & DirFileXML)
+                Dim NewFileXML1 As New FileInfo(RootDirectory & "\InputFiles\" & DirFileXML)
                 '
                 '  File already exist
                 '
                 If NewFileXML1.Exists Then
                     '
-                    Kill(RootDirectory & ".\InputFiles\" & DirFileXML)
+                    Kill(RootDirectory & "\InputFiles\" & DirFileXML)
                     '
                 End If
                 '
