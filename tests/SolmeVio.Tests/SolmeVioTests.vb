@@ -84,21 +84,21 @@ Public Class ConversionTests
         t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
         t.Rows.Add(key, "", "HeaderRef", "", "2", "11", "20", "0", "Customer", "", "", "0", "1")
         t.Rows.Add(key, "", "DetailPivot", ".", "5", "44", "1", "0", "", "", "", "0", "0")
-        t.Rows.Add(key, "", "DetailColumn", "", "5", "1", "10", "0", "Item", "", "", "0", "1")
-        t.Rows.Add(key, "", "DetailColumn", "", "5", "11", "20", "0", "Description", "", "", "0", "2")
-        t.Rows.Add(key, "", "DetailColumn", "", "5", "31", "5", "0", "Qty", "", "", "0", "3")
-        t.Rows.Add(key, "", "DetailColumn", "", "5", "36", "11", "0", "Amount", "", "", "0", "4")
+        t.Rows.Add(key, "", "DetailColumn", "", "5", "1", "10", "0", "Item", "", "", "0", "2")
+        t.Rows.Add(key, "", "DetailColumn", "", "5", "11", "20", "0", "Description", "", "", "0", "3")
+        t.Rows.Add(key, "", "DetailColumn", "", "5", "31", "5", "0", "Qty", "", "", "0", "4")
+        t.Rows.Add(key, "", "DetailColumn", "", "5", "36", "11", "0", "Amount", "", "", "0", "5")
         t.Rows.Add(key, "", "FooterPivot", "TOTAL", "8", "1", "5", "0", "", "", "", "0", "0")
-        t.Rows.Add(key, "", "FooterRef", "", "8", "36", "10", "0", "Total", "", "", "0", "1")
+        t.Rows.Add(key, "", "FooterRef", "", "8", "36", "10", "0", "Total", "", "", "0", "6")
         t.DataSet.WriteXml(f & "/sales_settings.xml")
         Return f & "/in/sales.txt"
     End Function
 
     ''' <summary>A comma-delimited export and the Delimited_ layout that matches it.</summary>
     Private Shared Function OrdersExport(ByVal f As String) As String
-        File.WriteAllText(f & "/in/orders.csv", "ORDER_EXPORT" & vbCrLf & "Id,Name,Amount" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
+        File.WriteAllText(f & "/in/orders.csv", "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
         Dim t As DataTable = SettingsTable()
-        Dim title As String = "Delimited_" & "ORDER_EXPORT".PadRight(20) & "_Id,Name,Amount"
+        Dim title As String = "Delimited_" & "ORDER_ID,NAME".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
         t.Rows.Add(title, "", "Title", title, "1", "1", "1", "0", "Orders", ",", "1;2;3", "0", "0")
         t.DataSet.WriteXml(f & "/orders_settings.xml")
         Return f & "/in/orders.csv"
@@ -129,6 +129,150 @@ Public Class ConversionTests
         Assert.Equal("B200", det.Rows(1)("Item"))
         Assert.Equal("5.25", det.Rows(1)("Amount"))
         Assert.Equal("15.75", ds.Tables("footer").Rows(0)("Total"))
+        Assert.True(File.Exists(input))
+    End Sub
+    <Fact>
+    Public Sub FixedReportToXmlWithDtd()
+        Dim f As String = Folder("xmldtd")
+        Dim input As String = SalesReport(f)
+        Convert(False, "XMLDTD", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Dim xml As String = File.ReadAllText(f & "/out/SALES REPORT Sales.xml")
+        Assert.Contains("<!DOCTYPE report SYSTEM ""SALES REPORT Sales.dtd"">", xml)
+        Dim dtd As String = File.ReadAllText(f & "/out/SALES REPORT Sales.dtd")
+        Assert.Contains("<!ELEMENT subreport (heading?,detail_labels?,detail_values+,footer?)>", dtd)
+        Assert.Contains("<!ELEMENT detail_values (Item,Description,Qty,Amount)>", dtd)
+    End Sub
+
+    <Fact>
+    Public Sub FixedReportToXmlWithStylesheet()
+        Dim f As String = Folder("xmlxsl")
+        Dim input As String = SalesReport(f)
+        Convert(False, "XMLXSL", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Dim xml As String = File.ReadAllText(f & "/out/SALES REPORT Sales.xml")
+        Assert.Contains("<?xml-stylesheet type=""text/xsl"" href=""\Dorvitia Stream\Dorvitia Stream Integration\XMLOutput\XSLT\SALES REPORT Sales.xslt""?>", xml)
+        Assert.Contains("<Item>A100</Item>", xml)
+    End Sub
+
+    <Fact>
+    Public Sub FixedReportToCsv()
+        Dim f As String = Folder("csv")
+        Dim input As String = SalesReport(f)
+        Convert(False, "CSV", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Assert.Equal({"Customer,Item,Description,Qty,Amount,Total", "ACME LTD,A100,Widget,2,10.50,15.75", "ACME LTD,B200,Gadget,1,5.25,15.75"},
+                     File.ReadAllLines(f & "/out/SALES REPORT Sales.csv"))
+    End Sub
+
+    <Fact>
+    Public Sub FixedReportToDataSet()
+        Dim f As String = Folder("dataset")
+        Dim input As String = SalesReport(f)
+        Convert(False, "DATASET", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Assert.Equal({"DataSet_SALES REPORT Sales.xml"}, Directory.GetFiles(f & "/out").Select(Function(x) Path.GetFileName(x)).ToArray())
+        Dim ds As New DataSet
+        ds.ReadXml(f & "/out/DataSet_SALES REPORT Sales.xml")
+        Assert.Equal("ACME LTD", ds.Tables("HeaderTable").Rows(0)("Customer"))
+        Assert.Equal(2, ds.Tables("DetailTable").Rows.Count)
+        Assert.Equal(10.5, CDbl(ds.Tables("DetailTable").Rows(0)("Amount")))
+        Assert.Equal(15.75, CDbl(ds.Tables("FooterTable").Rows(0)("Total")))
+    End Sub
+
+    <Fact>
+    Public Sub DelimitedReportToXmlAndCsv()
+        Dim f As String = Folder("delimited")
+        Dim input As String = OrdersExport(f)
+        Convert(False, "XML", Win(input), Win(f & "/orders_settings.xml"), Win(f & "/out"), "")
+        Dim ds As New DataSet
+        ds.ReadXml(f & "/out/Delimited_Orders.xml")
+        Assert.Equal(2, ds.Tables("detail_values").Rows.Count)
+        Assert.Equal("Pear", ds.Tables("detail_values").Rows(1)("NAME"))
+        Convert(False, "CSV", Win(input), Win(f & "/orders_settings.xml"), Win(f & "/out"), "")
+        Assert.Equal({"ORDER_ID,NAME,AMOUNT", "1,Apple,3.5", "2,Pear,4"}, File.ReadAllLines(f & "/out/Delimited_Orders.csv"))
+    End Sub
+
+    <Fact>
+    Public Sub PdfExcelAndWordThroughTheReportEngine()
+        Dim f As String = Folder("crystal")
+        Dim input As String = SalesReport(f)
+        Directory.CreateDirectory(Root & "/CrystalReports")
+        File.WriteAllText(Root & "/CrystalReports/SALES REPORT Sales.rpt", "")
+        File.WriteAllText(Root & "/CrystalReports/Excel_SALES REPORT Sales.rpt", "")
+        For Each t As String In {"PDF", "EXCEL", "WORD"}
+            Convert(False, t, Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Next
+        For Each ext As String In {"pdf", "xls", "doc"}
+            Dim ds As New DataSet
+            ds.ReadXml(f & "/out/SALES REPORT Sales." & ext)
+            Assert.Equal("Gadget", ds.Tables("DetailTable").Rows(1)("Description"))
+        Next
+    End Sub
+    Private Shared Function Names(ByVal folder As String) As String()
+        Return Directory.GetFiles(folder).Select(Function(x) Path.GetFileName(x)).OrderBy(Function(x) x).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub NamingOptionsExtendInputFileAndSaveAs()
+        Dim f As String = Folder("naming")
+        Dim input As String = SalesReport(f)
+        Dim args() As String = {"XML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "Extend"}
+        Convert(False, args)
+        Assert.Matches("^SALES REPORT Sales_\d{4}_\d+_\d+_\d+_\d+_\d+_\d+\.xml$", Names(f & "/out").Single())
+        File.Delete(Directory.GetFiles(f & "/out").Single())
+        args(5) = "Input_File"
+        Convert(False, args)
+        Assert.Equal({"sales.xml"}, Names(f & "/out"))
+        Convert(False, "CSV", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "Save_As", "Monthly.txt")
+        Assert.Equal({"Monthly.csv", "sales.xml"}, Names(f & "/out"))
+        Assert.StartsWith("Customer,Item", File.ReadAllText(f & "/out/Monthly.csv"))
+    End Sub
+
+    <Fact>
+    Public Sub InputIsDeletedOrMovedToTheArchive()
+        Dim f As String = Folder("disposal")
+        Dim input As String = SalesReport(f)
+        Convert(False, "XML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "", "", "DelInput")
+        Assert.False(File.Exists(input))
+        Assert.Equal({"SALES REPORT Sales.xml"}, Names(f & "/out"))
+        SalesReport(f)
+        Directory.CreateDirectory(f & "/archive")
+        Convert(False, "CSV", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "", "", "MoveInput", Win(f & "/archive"))
+        Assert.False(File.Exists(input))
+        Assert.Equal({"sales.txt"}, Names(f & "/archive"))
+        Assert.Equal({"SALES REPORT Sales.csv", "SALES REPORT Sales.xml"}, Names(f & "/out"))
+    End Sub
+
+    <Fact>
+    Public Sub RunIsLoggedWhenGenerateLogIsOn()
+        Dim f As String = Folder("log")
+        Dim input As String = SalesReport(f)
+        Convert(True, "XML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Dim line As String = "    Output File     : " & Win(f & "/out") & "\SALES REPORT Sales.xml"
+        Assert.Contains(line, File.ReadAllLines(Root & "/Log/ZenneNor.log"))
+        Assert.Contains(line, File.ReadAllLines(Root & "/Log/FSI_Batch.log"))
+        Assert.Empty(Directory.GetFiles(Root & "/Log", "Temp_*").Where(Function(x) File.ReadAllText(x).Contains(Win(f))))
+    End Sub
+
+    <Fact>
+    Public Sub ReportWithoutLayoutGetsAWarningPage()
+        Dim f As String = Folder("warning")
+        Dim input As String = OrdersExport(f)
+        SalesReport(f)
+        Dim said As String = Convert(False, "XML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Assert.Contains("Report Settings: not found", said)
+        Dim page As String = File.ReadAllText(Directory.GetFiles(f & "/out", "Dorvitia Stream Warning_*.html").Single())
+        Assert.Contains("The report - orders.csv - can not be converted", page)
+        Assert.Contains(File.ReadAllLines(Root & "/SetFiles/ZenneNor_Warning.txt")(0), page)
+        Assert.Contains("1,Apple,3.5 </br>", page)
+        Assert.Single(Directory.GetFiles(f & "/out"))
+    End Sub
+
+    <Fact>
+    Public Sub WrongArgumentsConvertNothing()
+        Dim f As String = Folder("arguments")
+        Dim input As String = SalesReport(f)
+        Assert.Contains("Wrong number of arguments", Convert(False, "XML", Win(input), Win(f & "/sales_settings.xml")))
+        Dim said As String = Convert(False, "HTML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Assert.Contains("The output type must be: XML, XMLDTD, XMLXSL, CSV, DATASET, PDF, EXCEL, WORD", said)
+        Assert.Empty(Directory.GetFiles(f & "/out"))
         Assert.True(File.Exists(input))
     End Sub
 End Class
