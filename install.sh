@@ -6,7 +6,7 @@ set -e
 cd "$(dirname "$0")"
 dotnet build Dorvitia.sln -c Release
 for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integration" "/DorvaDex/DorvaDex Integration"; do
-  for d in bin SetFiles Log InputFiles Batch/BatchDetail Batch/BatchDB Batch/BatchTB; do
+  for d in bin SetFiles Log InputFiles Batch/BatchDetail Batch/BatchDB Batch/BatchTB DataType/DatasetType DataType/TableType; do
     mkdir -p "$root/$d"
   done
   for p in 0*/src/bin/Release/net48; do

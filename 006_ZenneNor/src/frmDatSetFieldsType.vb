@@ -16,7 +16,8 @@ Public Class frmDatSetFieldsType
     Public newTable As New DataTable("DataSetFile")
     Public myDataRow As DataRow
     ''' <summary>
-    ''' File name with its extension, taken after the last backslash; for example
+    ''' File name with its extension, taken after the last backslash (or slash, as a file dialog gives
+    ''' it under Mono); for example
     ''' "C:\data\orders.xml" gives "orders.xml", so the catalogue becomes "DataSet_orders.xml".
     ''' </summary>
     Private FileNM As String
@@ -62,7 +63,7 @@ Public Class frmDatSetFieldsType
             ' Catch lets execution carry on with the earlier FileNM.
             If Mid(orgDataSetString, Len(orgDataSetString) - 3) = ".xml" Then
 
-                FileNM = Mid(orgDataSetString, InStrRev(orgDataSetString, "\") + 1)
+                FileNM = Mid(orgDataSetString, InStrRev(Replace(orgDataSetString, "/", "\"), "\") + 1)
                 myOrgBuff = Mid(FileNM, 1, Len(FileNM) - 4)
 
                 '' Get the DataSet File of Way
@@ -100,11 +101,14 @@ Public Class frmDatSetFieldsType
         Dim myTypeRow As DataRow
 
         Try
-            ' The columns are added to newTable, and newTable to typeDataSet, every time this
-            ' handler runs.
-            newTable.Columns.Add("Field", System.Type.GetType("System.String"))
-            newTable.Columns.Add("Type", System.Type.GetType("System.String"))
-            typeDataSet.Tables.Add(newTable)
+            ' The columns are added to newTable, and newTable to typeDataSet, on the first open
+            ' only; a later open starts again from an empty list.
+            If newTable.Columns.Count = 0 Then
+                newTable.Columns.Add("Field", System.Type.GetType("System.String"))
+                newTable.Columns.Add("Type", System.Type.GetType("System.String"))
+                typeDataSet.Tables.Add(newTable)
+            End If
+            newTable.Rows.Clear()
 
             ' The Exit For after the first row gives one entry per column rather than per data
             ' row; a table with no rows adds nothing.
