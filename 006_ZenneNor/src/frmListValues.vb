@@ -78,7 +78,7 @@ Public Class frmListValues
             p.Clear()
             For Each rowMulti In ds.Tables("ListOfValues").Rows
                 If Not IsDBNull(rowMulti(0)) And Not IsDBNull(rowMulti(1)) Then
-                    If rowMulti(0) = cmbListVal.Text Then
+                    If rowMulti(0) = Trim(cmbListVal.Text) Then
                         p.Rows.Add(New Object() {rowMulti(1)})
                     End If
                 End If
@@ -88,7 +88,10 @@ Public Class frmListValues
             MsgBox(ex.ToString)
         End Try
     End Sub
-    Private Sub cmbListVal_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbListVal.SelectedIndexChanged
+    ''' <summary>
+    ''' Picking a list or typing a name shows that list's values; a new name shows an empty grid.
+    ''' </summary>
+    Private Sub cmbListVal_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbListVal.TextChanged
         Me.LoadListVal()
     End Sub
     ''' <summary>
@@ -100,7 +103,7 @@ Public Class frmListValues
         Try
             For i = p.Rows.Count - 1 To 0 Step -1
                 If Not IsDBNull(p.Rows(i)(0)) Then
-                    If p.Rows(i)(0) = cmbListVal.Text Then p.Rows(i).Delete()
+                    If p.Rows(i)(0) = Trim(cmbListVal.Text) Then p.Rows(i).Delete()
                 End If
             Next
             ds.AcceptChanges()
@@ -114,15 +117,10 @@ Public Class frmListValues
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Dim row As DataRow
         Dim p As DataTable = ds.Tables("ListOfValues")
+        Dim ListName As String = Trim(cmbListVal.Text)
         Try
-            cmbListVal.Text = Trim(cmbListVal.Text)
-            If cmbListVal.Text = "" Then
+            If ListName = "" Then
                 MsgBox("Please input the List Name")
-                Exit Sub
-            End If
-            ' Names are kept whole in the file; a comma would split them in Copy_CreateListOfValues.
-            If InStr(cmbListVal.Text, ",") > 0 Then
-                MsgBox("Error. The List Name can not contain a comma")
                 Exit Sub
             End If
             Me.BindingContext(ds_temp, "Tmp_LV").EndCurrentEdit()
@@ -132,7 +130,7 @@ Public Class frmListValues
                     If Not IsDBNull(row(0)) Then
                         If Trim(row(0)) <> "" Then
                             Dim newRow As DataRow = p.NewRow
-                            newRow(0) = cmbListVal.Text
+                            newRow(0) = ListName
                             newRow(1) = Trim(row(0))
                             p.Rows.Add(newRow)
                         End If
@@ -141,8 +139,8 @@ Public Class frmListValues
             Next
             ds.AcceptChanges()
             ds.WriteXml(XML_ListOfValues, XmlWriteMode.WriteSchema)
-            If Not cmbListVal.Items.Contains(cmbListVal.Text) Then cmbListVal.Items.Add(cmbListVal.Text)
-            MsgBox("The list " & cmbListVal.Text & " has been saved")
+            If Not cmbListVal.Items.Contains(ListName) Then cmbListVal.Items.Add(ListName)
+            MsgBox("The list " & ListName & " has been saved")
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
