@@ -1004,8 +1004,8 @@ Partial Module Module1
                 'copy input to output
                 Out_File = ""
                 ' With Input_File, the output is moved into FSOutput under the input's base name.
-                ' The name gets .xml for XML types, DATASET and PDF, .csv for CSV, and stays bare
-                ' for EXCEL and WORD. Example: C:\In\Sales.txt as XML becomes FSOutput\Sales.xml.
+                ' The name gets .xml for XML types, DATASET, PDF, EXCEL and WORD, and .csv for CSV.
+                ' Example: C:\In\Sales.txt as XML becomes FSOutput\Sales.xml.
                 ' Out_File was reset just above, so the Crystal step can tell whether this rename
                 ' happened.
                 If Log_output_file <> "" And fInput_File And set_exist Then
@@ -1014,7 +1014,7 @@ Partial Module Module1
                         If InStr(Out_File, ".", CompareMethod.Binary) > 0 Then
                             Out_File = Mid(Out_File, 1, InStrRev(Out_File, ".", , CompareMethod.Binary) - 1)
                         End If
-                        If UCase(filetype) = "XML" Or UCase(filetype) = "XMLXSL" Or UCase(filetype) = "XMLDTD" Or UCase(filetype) = "DATASET" Or UCase(filetype) = "PDF" Then
+                        If UCase(filetype) = "XML" Or UCase(filetype) = "XMLXSL" Or UCase(filetype) = "XMLDTD" Or UCase(filetype) = "DATASET" Or UCase(filetype) = "PDF" Or UCase(filetype) = "EXCEL" Or UCase(filetype) = "WORD" Then
                             Out_File = Out_File & ".xml"
                         End If
                         If UCase(filetype) = "CSV" Then

@@ -529,6 +529,7 @@ Partial Module Module1
                         PrintLine(5, Space(10) & "</detail_labels>")
 
                         NoSubReportYN = False
+                        W_PrtFooter = True
                     End If
 
                     ' After a HeaderPivot, the previous subreport is closed if one was opened. A

@@ -67,7 +67,7 @@ Public Class ConversionTests
     ''' A sales report: title, a customer heading, two detail lines whose amounts have their decimal
     ''' point in column 44, and a total.
     ''' </summary>
-    Private Shared Function SalesReport(ByVal f As String) As String
+    Private Shared Function SalesReport(ByVal f As String, Optional ByVal heading As Boolean = True) As String
         Dim lines As New List(Of String)
         lines.Add("SALES REPORT".PadRight(40) & "Page: 1")
         lines.Add("Customer: ACME LTD")
@@ -81,8 +81,10 @@ Public Class ConversionTests
         Dim t As DataTable = SettingsTable()
         Dim key As String = "SALES REPORT"
         t.Rows.Add(key, "", "Title", key, "1", "1", "12", "0", "Sales", "", "", "0", "0")
-        t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
-        t.Rows.Add(key, "", "HeaderRef", "", "2", "11", "20", "0", "Customer", "", "", "0", "1")
+        If heading Then
+            t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
+            t.Rows.Add(key, "", "HeaderRef", "", "2", "11", "20", "0", "Customer", "", "", "0", "1")
+        End If
         t.Rows.Add(key, "", "DetailPivot", ".", "5", "44", "1", "0", "", "", "", "0", "0")
         t.Rows.Add(key, "", "DetailColumn", "", "5", "1", "10", "0", "Item", "", "", "0", "2")
         t.Rows.Add(key, "", "DetailColumn", "", "5", "11", "20", "0", "Description", "", "", "0", "3")
@@ -193,15 +195,19 @@ Public Class ConversionTests
     Public Sub PdfExcelAndWordThroughTheReportEngine()
         Dim f As String = Folder("crystal")
         Dim input As String = SalesReport(f)
+        ' The reports the engine loads: <title>.rpt, Excel_<title>.rpt, and DataSet_<title>.rpt when the
+        ' data file is named after the input (Input_File).
         Directory.CreateDirectory(Root & "/CrystalReports")
-        File.WriteAllText(Root & "/CrystalReports/SALES REPORT Sales.rpt", "")
-        File.WriteAllText(Root & "/CrystalReports/Excel_SALES REPORT Sales.rpt", "")
-        For Each t As String In {"PDF", "EXCEL", "WORD"}
-            Convert(False, t, Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        For Each rpt As String In {"SALES REPORT Sales", "Excel_SALES REPORT Sales", "DataSet_SALES REPORT Sales"}
+            File.WriteAllText(Root & "/CrystalReports/" & rpt & ".rpt", "")
         Next
-        For Each ext As String In {"pdf", "xls", "doc"}
+        Convert(False, "PDF", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Convert(False, "EXCEL", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Convert(False, "WORD", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "Input_File")
+        Assert.Equal({"SALES REPORT Sales.pdf", "SALES REPORT Sales.xls", "sales.doc"}, Names(f & "/out"))
+        For Each file_out As String In Directory.GetFiles(f & "/out")
             Dim ds As New DataSet
-            ds.ReadXml(f & "/out/SALES REPORT Sales." & ext)
+            ds.ReadXml(file_out)
             Assert.Equal("Gadget", ds.Tables("DetailTable").Rows(1)("Description"))
         Next
     End Sub
@@ -274,5 +280,15 @@ Public Class ConversionTests
         Assert.Contains("The output type must be: XML, XMLDTD, XMLXSL, CSV, DATASET, PDF, EXCEL, WORD", said)
         Assert.Empty(Directory.GetFiles(f & "/out"))
         Assert.True(File.Exists(input))
+    End Sub
+    <Fact>
+    Public Sub FooterIsWrittenWithoutAHeading()
+        Dim f As String = Folder("noheading")
+        Dim input As String = SalesReport(f, heading:=False)
+        Convert(False, "XML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+        Dim ds As New DataSet
+        ds.ReadXml(f & "/out/SALES REPORT Sales.xml")
+        Assert.Equal(2, ds.Tables("detail_values").Rows.Count)
+        Assert.Equal("15.75", ds.Tables("footer").Rows(0)("Total"))
     End Sub
 End Class
