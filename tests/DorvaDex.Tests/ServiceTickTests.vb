@@ -58,6 +58,9 @@ Public Class ServiceTickTests
         Finally
             svc.Dispose()
             Environment.CurrentDirectory = keep
+            For Each f As String In Directory.GetFiles(Inputs, "Running_dvx_*")
+                File.Delete(f)
+            Next
         End Try
     End Sub
 End Class
