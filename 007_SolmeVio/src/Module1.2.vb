@@ -39,7 +39,7 @@ Partial Module Module1
         Try
             Call Expire_Date()
             Call FSI_Version()
-            If VersionFSI = "FSIClient" Or VersionFSI = "STDClient" Then Exit Sub
+            If VersionFSI = "FSIClient" Or VersionFSI = "StdClient" Then Exit Sub
 
             ' Logging is on only when the GenerateLog setting is exactly the lowercase text yes.
             ' GenerateLog guards every log write below, yet the per-run temp log on channel 10 is
