@@ -637,7 +637,7 @@ Partial Module Module1
                 Next I
             End If
 
-        Loop Until EOF(3) Or BloMem = 30
+        Loop Until EOF(3)
 
 
         ' The last opened subreport is closed only here, since each other subreport is closed when

@@ -606,7 +606,7 @@ Partial Module Module1
                     Pro(2, Galil - 1) = Pro(2, Galil)
                 Next Galil
             End If
-        Loop Until EOF(3) Or LenPro = 30
+        Loop Until EOF(3)
 
         FileClose(3)
 		FileClose(4)

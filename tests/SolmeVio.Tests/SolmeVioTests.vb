@@ -291,4 +291,23 @@ Public Class ConversionTests
         Assert.Equal(2, ds.Tables("detail_values").Rows.Count)
         Assert.Equal("15.75", ds.Tables("footer").Rows(0)("Total"))
     End Sub
+    <Fact>
+    Public Sub HeadingValueTenLinesBelowItsPivot()
+        Dim f As String = Folder("span")
+        File.WriteAllText(f & "/in/sales.txt", "SALES REPORT" & vbCrLf & "Customer: ACME LTD" & vbCrLf & New String(CChar(vbLf), 9).Replace(vbLf, vbCrLf) &
+                          "Region:   NORTH" & vbCrLf & "A100".PadRight(42) & "0.50" & vbCrLf)
+        Dim t As DataTable = SettingsTable()
+        Dim key As String = "SALES REPORT"
+        t.Rows.Add(key, "", "Title", key, "1", "1", "12", "0", "Sales", "", "", "0", "0")
+        t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "HeaderRef", "", "2", "11", "20", "0", "Region", "", "", "10", "1")
+        t.Rows.Add(key, "", "DetailPivot", ".", "13", "44", "1", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "DetailColumn", "", "13", "1", "10", "0", "Item", "", "", "0", "2")
+        t.DataSet.WriteXml(f & "/span_settings.xml")
+        For Each ty As String In {"XML", "CSV"}
+            Convert(False, ty, Win(f & "/in/sales.txt"), Win(f & "/span_settings.xml"), Win(f & "/out"), "")
+        Next
+        Assert.Contains("<Region>NORTH</Region>", File.ReadAllText(f & "/out/SALES REPORT Sales.xml"))
+        Assert.Equal({"Region,Item", "NORTH,A100"}, File.ReadAllLines(f & "/out/SALES REPORT Sales.csv"))
+    End Sub
 End Class
