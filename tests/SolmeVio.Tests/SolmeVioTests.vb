@@ -1,9 +1,9 @@
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Runs, in an application domain of its own (Module1 keeps its state between calls, as one run
-''' of the program would), what SolmeVio's Main runs once its licence check has passed: the
-''' paths Main sets first, the GenerateLog flag the check leaves, then Run_Conversion.
+''' Runs, in an application domain of its own (Module1 keeps its state between calls, and each run
+''' of the program starts afresh), what SolmeVio's Main runs around its licence check: the paths Main
+''' sets first, the GenerateLog flag a passed check leaves, then Run_Conversion.
 ''' </summary>
 Public Class Runner
     Inherits MarshalByRefObject
@@ -37,6 +37,10 @@ Public Class ConversionTests
         Next
         For Each f As String In {"FSI_Parameters.xml", "ListOfValues.xml", "Certified_Reports.xml", "ZenneNor_Warning.txt"}
             File.Copy(Path.Combine(repo, "SetFiles", f), Root & "/SetFiles/" & f, True)
+        Next
+        ' A run that died keeps its Running_ marker, which holds its report back for an hour.
+        For Each f As String In Directory.GetFiles(Root & "/InputFiles", "Running_sv007_*")
+            File.Delete(f)
         Next
     End Sub
 
@@ -77,7 +81,7 @@ Public Class ConversionTests
         lines.Add("B200".PadRight(10) & "Gadget".PadRight(20) & "1".PadLeft(5) & "5.25".PadLeft(11))
         lines.Add("")
         lines.Add("TOTAL".PadRight(35) & "15.75".PadLeft(10))
-        File.WriteAllText(f & "/in/sales.txt", String.Join(vbCrLf, lines) & vbCrLf)
+        File.WriteAllText(f & "/in/sv007_sales.txt", String.Join(vbCrLf, lines) & vbCrLf)
         Dim t As DataTable = SettingsTable()
         Dim key As String = "SALES REPORT"
         t.Rows.Add(key, "", "Title", key, "1", "1", "12", "0", "Sales", "", "", "0", "0")
@@ -93,17 +97,17 @@ Public Class ConversionTests
         t.Rows.Add(key, "", "FooterPivot", "TOTAL", "8", "1", "5", "0", "", "", "", "0", "0")
         t.Rows.Add(key, "", "FooterRef", "", "8", "36", "10", "0", "Total", "", "", "0", "6")
         t.DataSet.WriteXml(f & "/sales_settings.xml")
-        Return f & "/in/sales.txt"
+        Return f & "/in/sv007_sales.txt"
     End Function
 
     ''' <summary>A comma-delimited export and the Delimited_ layout that matches it.</summary>
     Private Shared Function OrdersExport(ByVal f As String) As String
-        File.WriteAllText(f & "/in/orders.csv", "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
+        File.WriteAllText(f & "/in/sv007_orders.csv", "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
         Dim t As DataTable = SettingsTable()
         Dim title As String = "Delimited_" & "ORDER_ID,NAME".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
         t.Rows.Add(title, "", "Title", title, "1", "1", "1", "0", "Orders", ",", "1;2;3", "0", "0")
         t.DataSet.WriteXml(f & "/orders_settings.xml")
-        Return f & "/in/orders.csv"
+        Return f & "/in/sv007_orders.csv"
     End Function
 
     Private Shared Function SettingsTable() As DataTable
@@ -204,7 +208,7 @@ Public Class ConversionTests
         Convert(False, "PDF", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
         Convert(False, "EXCEL", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
         Convert(False, "WORD", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "Input_File")
-        Assert.Equal({"SALES REPORT Sales.pdf", "SALES REPORT Sales.xls", "sales.doc"}, Names(f & "/out"))
+        Assert.Equal({"SALES REPORT Sales.pdf", "SALES REPORT Sales.xls", "sv007_sales.doc"}, Names(f & "/out"))
         For Each file_out As String In Directory.GetFiles(f & "/out")
             Dim ds As New DataSet
             ds.ReadXml(file_out)
@@ -225,9 +229,9 @@ Public Class ConversionTests
         File.Delete(Directory.GetFiles(f & "/out").Single())
         args(5) = "Input_File"
         Convert(False, args)
-        Assert.Equal({"sales.xml"}, Names(f & "/out"))
+        Assert.Equal({"sv007_sales.xml"}, Names(f & "/out"))
         Convert(False, "CSV", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "Save_As", "Monthly.txt")
-        Assert.Equal({"Monthly.csv", "sales.xml"}, Names(f & "/out"))
+        Assert.Equal({"Monthly.csv", "sv007_sales.xml"}, Names(f & "/out"))
         Assert.StartsWith("Customer,Item", File.ReadAllText(f & "/out/Monthly.csv"))
     End Sub
 
@@ -242,7 +246,7 @@ Public Class ConversionTests
         Directory.CreateDirectory(f & "/archive")
         Convert(False, "CSV", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "", "", "MoveInput", Win(f & "/archive"))
         Assert.False(File.Exists(input))
-        Assert.Equal({"sales.txt"}, Names(f & "/archive"))
+        Assert.Equal({"sv007_sales.txt"}, Names(f & "/archive"))
         Assert.Equal({"SALES REPORT Sales.csv", "SALES REPORT Sales.xml"}, Names(f & "/out"))
     End Sub
 
@@ -265,7 +269,7 @@ Public Class ConversionTests
         Dim said As String = Convert(False, "XML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
         Assert.Contains("Report Settings: not found", said)
         Dim page As String = File.ReadAllText(Directory.GetFiles(f & "/out", "Dorvitia Stream Warning_*.html").Single())
-        Assert.Contains("The report - orders.csv - can not be converted", page)
+        Assert.Contains("The report - sv007_orders.csv - can not be converted", page)
         Assert.Contains(File.ReadAllLines(Root & "/SetFiles/ZenneNor_Warning.txt")(0), page)
         Assert.Contains("1,Apple,3.5 </br>", page)
         Assert.Single(Directory.GetFiles(f & "/out"))
@@ -294,7 +298,7 @@ Public Class ConversionTests
     <Fact>
     Public Sub HeadingValueTenLinesBelowItsPivot()
         Dim f As String = Folder("span")
-        File.WriteAllText(f & "/in/sales.txt", "SALES REPORT" & vbCrLf & "Customer: ACME LTD" & vbCrLf & New String(CChar(vbLf), 9).Replace(vbLf, vbCrLf) &
+        File.WriteAllText(f & "/in/sv007_sales.txt", "SALES REPORT" & vbCrLf & "Customer: ACME LTD" & vbCrLf & New String(CChar(vbLf), 9).Replace(vbLf, vbCrLf) &
                           "Region:   NORTH" & vbCrLf & "A100".PadRight(42) & "0.50" & vbCrLf)
         Dim t As DataTable = SettingsTable()
         Dim key As String = "SALES REPORT"
@@ -305,7 +309,7 @@ Public Class ConversionTests
         t.Rows.Add(key, "", "DetailColumn", "", "13", "1", "10", "0", "Item", "", "", "0", "2")
         t.DataSet.WriteXml(f & "/span_settings.xml")
         For Each ty As String In {"XML", "CSV"}
-            Convert(False, ty, Win(f & "/in/sales.txt"), Win(f & "/span_settings.xml"), Win(f & "/out"), "")
+            Convert(False, ty, Win(f & "/in/sv007_sales.txt"), Win(f & "/span_settings.xml"), Win(f & "/out"), "")
         Next
         Assert.Contains("<Region>NORTH</Region>", File.ReadAllText(f & "/out/SALES REPORT Sales.xml"))
         Assert.Equal({"Region,Item", "NORTH,A100"}, File.ReadAllLines(f & "/out/SALES REPORT Sales.csv"))
