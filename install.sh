@@ -6,7 +6,7 @@ set -e
 cd "$(dirname "$0")"
 dotnet build Dorvitia.sln -c Release
 for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integration" "/DorvaDex/DorvaDex Integration"; do
-  for d in bin SetFiles Log InputFiles Batch/BatchDetail Batch/BatchDB Batch/BatchTB; do
+  for d in bin SetFiles Log InputFiles Batch/BatchDetail Batch/BatchDB Batch/BatchTB DataType/DatasetType DataType/TableType; do
     mkdir -p "$root/$d"
   done
   for p in 0*/src/bin/Release/net48; do
@@ -15,3 +15,12 @@ for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integr
   done
   cp -rf SetFiles/. "$root/SetFiles/"
 done
+# The conversion records database that SetFiles/FSI_Connection.xml names (tables of SetFiles/FSI_Database.sql),
+# made once: a later install keeps its rows.
+db="/Dorvitia Stream/Dorvitia Stream Integration/SetFiles/FSI_Records.db"
+[ -f "$db" ] || isql -b -k "Driver=SQLite3;Database=$db" < SetFiles/FSI_Database.sql > /dev/null
+# DorvaDex's tick starts "C:\Program Files\DorvaDex\DorvaDex Integration\Batch\Batch_FS_Service.bat"; under Mono that
+# is the folder C: under the service's working folder, the DorvaDex root as the README starts it: link it to Batch there.
+dvx="/DorvaDex/DorvaDex Integration"
+mkdir -p "$dvx/C:/Program Files/DorvaDex/DorvaDex Integration"
+ln -sfn "$dvx/Batch" "$dvx/C:/Program Files/DorvaDex/DorvaDex Integration/Batch"

@@ -32,48 +32,14 @@ Partial Module Module1
         ' args(7)    Input File:          DelInput or MoveInput (optional)
         ' args(8)    Move Files to:       Path (a dir) - optional
 
-        Dim i As Short
-        Dim idx As Integer
-        Dim x As Integer
-        ' Holds the first 50 lines of the working copy in slots 1 to 50, and slot 0 is never
-        ' filled. Settings rows index it directly by line number, and the warning page reuses
-        ' slots 1 to 40 as its sample.
-        Dim s1line(50) As String
-        Dim ST1() As SelSt
-        Dim MyDSTTitle As SelSt
-        Dim TitlePivot As String
-        Dim ddd As String
-        Dim MyInput As String
-        Dim MySet As String
-        Dim MySAVEAS As String
-        Dim MyDelInput As String
-        Dim MyMoveInput As String
-        Dim go_on As Boolean
-        Dim RunFileDel As Boolean
-
-        ' Prog_folder first gets a number and is then overwritten with the path GetFolderPath
-        ' returns for that special-folder value. Every log, settings and temp path below is built
-        ' under RootDirectory from it.
-        Prog_folder = 38
-        Prog_folder = System.Environment.GetFolderPath(Prog_folder)
-        RootDirectory = Prog_folder & "\Dorvitia Stream\Dorvitia Stream Integration"
-
-        LogRuntimeMain = RootDirectory & "\Log\FSI_Runtime.log"
-        ' RndVal is only assigned further down, so this name takes whatever RndVal holds at this
-        ' moment. LogTemp and tmp_filex are built after the assignment and get this run's fresh
-        ' value. Moving this line changes which runtime log file the run writes to.
-        LogRuntime = RootDirectory & "\Log\Temp_Runtime_logfile" & RndVal
-        FSI_Parameters = RootDirectory & "\SetFiles\FSI_Parameters.xml"
-        Dim tPivot As Boolean
-        Dim RepStart As String
-        Dim ExistOut As Boolean
+        Call Set_Paths()
         ' Edition and registration checks. A client edition or an invalid copy ends the run before
         ' any input file is touched, and a register note is appended when logging is on. Any
         ' exception in this block is swallowed and the run carries on.
         Try
             Call Expire_Date()
             Call FSI_Version()
-            If VersionFSI = "FSIClient" Or VersionFSI = "STDClient" Then Exit Sub
+            If VersionFSI = "FSIClient" Or VersionFSI = "StdClient" Then Exit Sub
 
             ' Logging is on only when the GenerateLog setting is exactly the lowercase text yes.
             ' GenerateLog guards every log write below, yet the per-run temp log on channel 10 is
@@ -96,6 +62,56 @@ Partial Module Module1
             End If
         Catch excSyst As Exception
         End Try
+        Call Run_Conversion(CmdArgs)
+    End Sub
+
+    ''' <summary>
+    ''' The root folder of the programs and the log and settings files built under it; Main sets
+    ''' them before the checks, which read the settings.
+    ''' </summary>
+    Sub Set_Paths()
+        ' Prog_folder first gets a number and is then overwritten with the path GetFolderPath
+        ' returns for that special-folder value. Every log, settings and temp path below is built
+        ' under RootDirectory from it.
+        Prog_folder = 38
+        Prog_folder = System.Environment.GetFolderPath(Prog_folder)
+        RootDirectory = Prog_folder & "\Dorvitia Stream\Dorvitia Stream Integration"
+
+        LogRuntimeMain = RootDirectory & "\Log\FSI_Runtime.log"
+        ' RndVal is only assigned further down, so this name takes whatever RndVal holds at this
+        ' moment. LogTemp and tmp_filex are built after the assignment and get this run's fresh
+        ' value. Moving this line changes which runtime log file the run writes to.
+        LogRuntime = RootDirectory & "\Log\Temp_Runtime_logfile" & RndVal
+        FSI_Parameters = RootDirectory & "\SetFiles\FSI_Parameters.xml"
+    End Sub
+
+    ''' <summary>
+    ''' What Main runs once the edition and registration checks have passed: the argument checks,
+    ''' the run guards, the conversion, logging and the fate of the input file.
+    ''' </summary>
+    Sub Run_Conversion(ByVal CmdArgs() As String)
+        Dim i As Short
+        Dim idx As Integer
+        Dim x As Integer
+        ' Holds the first 50 lines of the working copy in slots 1 to 50, and slot 0 is never
+        ' filled. Settings rows index it directly by line number, and the warning page reuses
+        ' slots 1 to 40 as its sample.
+        Dim s1line(50) As String
+        Dim ST1() As SelSt
+        Dim MyDSTTitle As SelSt
+        Dim TitlePivot As String
+        Dim ddd As String
+        Dim MyInput As String
+        Dim MySet As String
+        Dim MySAVEAS As String
+        Dim MyDelInput As String
+        Dim MyMoveInput As String
+        Dim go_on As Boolean
+        Dim RunFileDel As Boolean
+
+        Dim tPivot As Boolean
+        Dim RepStart As String
+        Dim ExistOut As Boolean
 
         ' Builds a per-run number for temp and warning file names from the clock and Rnd. Example:
         ' millisecond 499, minute 9, second 29 and Rnd 0.5 give Int(500 × 10 × 30 × 1.5) = 225000.
@@ -988,8 +1004,8 @@ Partial Module Module1
                 'copy input to output
                 Out_File = ""
                 ' With Input_File, the output is moved into FSOutput under the input's base name.
-                ' The name gets .xml for XML types, DATASET and PDF, .csv for CSV, and stays bare
-                ' for EXCEL and WORD. Example: C:\In\Sales.txt as XML becomes FSOutput\Sales.xml.
+                ' The name gets .xml for XML types, DATASET, PDF, EXCEL and WORD, and .csv for CSV.
+                ' Example: C:\In\Sales.txt as XML becomes FSOutput\Sales.xml.
                 ' Out_File was reset just above, so the Crystal step can tell whether this rename
                 ' happened.
                 If Log_output_file <> "" And fInput_File And set_exist Then
@@ -998,7 +1014,7 @@ Partial Module Module1
                         If InStr(Out_File, ".", CompareMethod.Binary) > 0 Then
                             Out_File = Mid(Out_File, 1, InStrRev(Out_File, ".", , CompareMethod.Binary) - 1)
                         End If
-                        If UCase(filetype) = "XML" Or UCase(filetype) = "XMLXSL" Or UCase(filetype) = "XMLDTD" Or UCase(filetype) = "DATASET" Or UCase(filetype) = "PDF" Then
+                        If UCase(filetype) = "XML" Or UCase(filetype) = "XMLXSL" Or UCase(filetype) = "XMLDTD" Or UCase(filetype) = "DATASET" Or UCase(filetype) = "PDF" Or UCase(filetype) = "EXCEL" Or UCase(filetype) = "WORD" Then
                             Out_File = Out_File & ".xml"
                         End If
                         If UCase(filetype) = "CSV" Then
