@@ -270,11 +270,11 @@ Namespace Global.AxMSHierarchicalFlexGridLib
             x = p.X - AutoScrollPosition.X
             y = p.Y - AutoScrollPosition.Y
             c = 1
-            Do While c < mCols - 1 And x >= mLeft(c + 1)
+            Do While c < mCols - 1 AndAlso x >= mLeft(c + 1)
                 c = c + 1
             Loop
             r = 1
-            Do While r < mRows - 1 And y >= mTop(r + 1)
+            Do While r < mRows - 1 AndAlso y >= mTop(r + 1)
                 r = r + 1
             Loop
             HitCell = New Point(c, r)

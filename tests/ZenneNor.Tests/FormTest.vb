@@ -120,7 +120,8 @@ End Module
 
 ''' <summary>
 ''' The install roots the program computes under Mono (MONO_IOMAP=all maps "\Dorvitia Stream\..."),
-''' with the settings files that ship in the repo's SetFiles copied in, as the install step does.
+''' with the settings files that ship in the repo's SetFiles copied in, as the install step does, and
+''' the paths that Sub Main sets before it opens the main window, for tests that open a screen alone.
 ''' </summary>
 Public Module ZenneNorRoot
     Public Const Root As String = "/Dorvitia Stream/ZenneNor"
@@ -133,5 +134,15 @@ Public Module ZenneNorRoot
         For Each f As String In Directory.GetFiles(Path.Combine(repo, "SetFiles"))
             File.Copy(f, Root & "/SetFiles/" & Path.GetFileName(f), True)
         Next
+        ZenneNor.modMain.Prog_folder = ""
+        ZenneNor.modMain.RootDirectory = "\Dorvitia Stream\ZenneNor"
+        ZenneNor.modMain.LogFilePath = ZenneNor.modMain.RootDirectory & "\Log\ZenneNor.log"
+        ZenneNor.modMain.FS_Settings_XML = ZenneNor.modMain.RootDirectory & "\SetFiles\Settings_XML.xml"
+        ZenneNor.modMain.XML_ListOfValues = ZenneNor.modMain.RootDirectory & "\SetFiles\ListOfValues.xml"
+        ZenneNor.modMain.FileSettings = ZenneNor.modMain.RootDirectory & "\SetFiles\DorvitiaSet.fss"
+        ZenneNor.modMain.Certified_Reports = ZenneNor.modMain.RootDirectory & "\SetFiles\Certified_Reports.xml"
+        ZenneNor.modMain.FSI_Parameters = ZenneNor.modMain.RootDirectory & "\SetFiles\FSI_Parameters.xml"
+        ZenneNor.modMain.XML_BatchList = ZenneNor.modMain.RootDirectory & "\SetFiles\BatchList.xml"
+        ZenneNor.modMain.NbrRows = 150
     End Sub
 End Module
