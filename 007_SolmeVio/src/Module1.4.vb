@@ -529,6 +529,7 @@ Partial Module Module1
                         PrintLine(5, Space(10) & "</detail_labels>")
 
                         NoSubReportYN = False
+                        W_PrtFooter = True
                     End If
 
                     ' After a HeaderPivot, the previous subreport is closed if one was opened. A
@@ -636,7 +637,7 @@ Partial Module Module1
                 Next I
             End If
 
-        Loop Until EOF(3) Or BloMem = 30
+        Loop Until EOF(3)
 
 
         ' The last opened subreport is closed only here, since each other subreport is closed when
