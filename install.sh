@@ -15,6 +15,10 @@ for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integr
   done
   cp -rf SetFiles/. "$root/SetFiles/"
 done
+# The folders ZenneNor's exports write to.
+for d in XMLOutput/XSLT HTMLOutput Dataset PDF ExcelOutput Word; do
+  mkdir -p "/Dorvitia Stream/ZenneNor/$d"
+done
 # The conversion records database that SetFiles/FSI_Connection.xml names (tables of SetFiles/FSI_Database.sql),
 # made once: a later install keeps its rows.
 db="/Dorvitia Stream/Dorvitia Stream Integration/SetFiles/FSI_Records.db"
