@@ -40,5 +40,19 @@ Friend Class frmMain
 		' client area as a normal window: its menus then show in this form's menu bar.
 		frmStart.DefInstance.WindowState = System.Windows.Forms.FormWindowState.Normal
 		frmStart.DefInstance.Bounds = New System.Drawing.Rectangle(0, 0, Me.ClientSize.Width - 4, Me.ClientSize.Height - 4)
+		' Mono shows the main screen's menus as copies made once (its MergedMenu): each copy takes
+		' the Enabled state of the main screen's own items as it opens.
+		Dim Item As System.Windows.Forms.MenuItem
+		For Each Item In frmStart.DefInstance.MergedMenu.MenuItems
+			AddHandler Item.Popup, AddressOf Menu_Popup
+		Next
+	End Sub
+
+	Private Sub Menu_Popup(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+		Dim Shown As System.Windows.Forms.MenuItem = eventSender
+		Dim I As Integer
+		For I = 0 To Shown.MenuItems.Count - 1
+			Shown.MenuItems(I).Enabled = frmStart.DefInstance.Menu.MenuItems(Shown.Index).MenuItems(I).Enabled
+		Next
 	End Sub
 End Class
