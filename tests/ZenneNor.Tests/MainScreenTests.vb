@@ -189,6 +189,10 @@ Public Class MainScreenTests
         Click(c.cmdCSV_XML)
         Assert.Contains("<City>Oslo</City>", File.ReadAllText(Out("XMLOutput/Delimited_Orders.xml")))
         Assert.True(File.Exists(Out("XMLOutput/Delimited_Orders.dtd")))
+        Click(c.cmdCSV_HTML)
+        Assert.Contains("Kyiv", File.ReadAllText(Out("HTMLOutput/Delimited_Orders.html")))
+        Click(c.cmdCSV_XMLXSL)
+        Assert.Contains("City", File.ReadAllText(Out("XMLOutput/XSLT/Delimited_Orders.xslt")))
         Click(c.cmdClose)
 
         OpenReport(OrdersFile, "orders.csv")
