@@ -217,7 +217,9 @@ Public Class frmDatSetFieldsType
     End Sub
 
     Private Sub frmDatSetFieldsType_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
+        ' The grid has the focus first. Mono's DataGrid ends its list's edit when it loses the focus
+        ' and throws when it has no list, so it is bound to the still empty data set from the start.
+        DataGridSel.DataSource = typeDataSet
     End Sub
 
 End Class

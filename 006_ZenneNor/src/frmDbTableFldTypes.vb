@@ -51,6 +51,10 @@ Partial Public Class frmDbTableFldTypes
             End If
             LoadCombo()
             CreateFieldsList()
+            ' Mono's DataGrid ends its list's edit when it loses the focus and throws when it has no
+            ' list, so the grid is bound to the still empty field list from the start.
+            DataGrid1.DataSource = ds_fstable
+            DataGrid1.DataMember = "FS_Table_Row"
             CheckAppend.Checked = False 'set checkbox of append to false
             CheckAppendOnly.Checked = False 'set checkbox of append to false
         Catch ex As Exception

@@ -101,7 +101,8 @@ Public Class DbScreensTests
         Return Root & "/Dataset/" & name
     End Function
 
-    ' A second dataset picked in the same window replaces the first one's fields.
+    ' The grid has the focus first and loses it before any dataset is read; a second dataset
+    ' picked in the same window replaces the first one's fields.
     <Fact>
     Public Sub DatasetFieldTypesAreSaved()
         Dim other As String = MakeDataset("Other.xml", "Other", GetType(String))
@@ -113,6 +114,7 @@ Public Class DbScreensTests
             Sub()
                 f = New ZenneNor.frmDatSetFieldsType
                 f.Show()
+                f.cmdOpenDataset.Select()
                 f.cmdOpenDataset.PerformClick()
             End Sub, other)
         Dim said As List(Of String) = FormTest.RunAnswering(
@@ -150,6 +152,8 @@ Public Class DbScreensTests
                 c.Close()
                 Dim f As New ZenneNor.frmDbTableFldTypes
                 f.Show()
+                f.DataGrid1.Select()
+                f.cmbDbTable.Select()
                 f.cmbDbTable.SelectedItem = "ShopHidden"
                 tables.AddRange(f.cmbTables.Items.Cast(Of String))
                 f.cmbTables.SelectedItem = "Orders"
