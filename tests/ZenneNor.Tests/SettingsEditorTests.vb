@@ -56,6 +56,8 @@ Public Class SettingsEditorTests
                                              For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
                                                  f.Dispose()
                                              Next
+                                             ' As before the first start: Sub Main's frmMain becomes the default instance again.
+                                             frmMain.DefInstance = Nothing
                                          End Try
                                      End Sub, answers)
     End Function
