@@ -3,11 +3,14 @@ Imports System.Data.Odbc
 ''' <summary>
 ''' Tools > Database Connection, Change Dataset Fields Types and Change Table Fields Types, driven
 ''' through the forms' own controls on a SQLite database and files made here, under a root of
-''' their own (RootDirectory is the one value Sub Main would have set).
+''' their own (RootDirectory, the one value Sub Main would have set, points there while they run).
 ''' </summary>
 Public Class DbScreensTests
+    Implements IDisposable
+
     Const Root As String = "/tmp/zennenor_dbscreens"
     Const Saved As String = "The connection has been saved"
+    Private ReadOnly SavedRoot As String = ZenneNor.modMain.RootDirectory
 
     Public Sub New()
         If Directory.Exists(Root) Then Directory.Delete(Root, True)
@@ -20,6 +23,10 @@ Public Class DbScreensTests
         Loop
         File.Copy(Path.Combine(repo, "SetFiles", "FSI_Connection.xml"), Root & "/SetFiles/FSI_Connection.xml")
         ZenneNor.modMain.RootDirectory = Root
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ZenneNor.modMain.RootDirectory = SavedRoot
     End Sub
 
     ''' <summary>A SQLite database with an Orders table and its append table.</summary>
