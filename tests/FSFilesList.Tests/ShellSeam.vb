@@ -10,26 +10,8 @@ Module ShellSeam
     Public Function Shell(ByVal PathName As String, Optional ByVal Style As AppWinStyle = AppWinStyle.MinimizedFocus,
                           Optional ByVal Wait As Boolean = False, Optional ByVal Timeout As Integer = -1) As Integer
         Dim parts() As String = PathName.Trim().Trim(""""c).Split({""" """}, StringSplitOptions.None)
-        Dim d As AppDomain = AppDomain.CreateDomain("SolmeVio", Nothing, AppDomain.CurrentDomain.SetupInformation)
-        Try
-            Dim r As SolmeVioBehindCheck = CType(d.CreateInstanceAndUnwrap(GetType(SolmeVioBehindCheck).Assembly.FullName,
-                                                                           GetType(SolmeVioBehindCheck).FullName), SolmeVioBehindCheck)
-            r.Run(parts(0).Replace("\", "/"), parts.Skip(1).ToArray())
-        Finally
-            AppDomain.Unload(d)
-        End Try
+        SolmeVioBehindCheck.Convert(parts(0).Replace("\", "/"), False, parts.Skip(1).ToArray())
         Return 0
     End Function
 
 End Module
-
-Public Class SolmeVioBehindCheck
-    Inherits MarshalByRefObject
-
-    Public Sub Run(ByVal exe As String, ByVal args() As String)
-        Dim m As Type = Reflection.Assembly.LoadFrom(exe).GetType("SolmeVio.Module1", True)
-        m.GetMethod("Set_Paths").Invoke(Nothing, Nothing)
-        m.GetField("GenerateLog").SetValue(Nothing, False)
-        m.GetMethod("Run_Conversion").Invoke(Nothing, New Object() {args})
-    End Sub
-End Class

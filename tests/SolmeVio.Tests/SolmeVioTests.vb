@@ -1,24 +1,6 @@
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Runs, in an application domain of its own (Module1 keeps its state between calls, and each run
-''' of the program starts afresh), what SolmeVio's Main runs around its licence check: the paths Main
-''' sets first, the GenerateLog flag a passed check leaves, then Run_Conversion.
-''' </summary>
-Public Class Runner
-    Inherits MarshalByRefObject
-
-    Public Function Run(ByVal args() As String, ByVal log As Boolean) As String
-        Dim sw As New StringWriter
-        Console.SetOut(sw)
-        SolmeVio.Module1.Set_Paths()
-        SolmeVio.Module1.GenerateLog = log
-        SolmeVio.Module1.Run_Conversion(args)
-        Return sw.ToString()
-    End Function
-End Class
-
-''' <summary>
 ''' Each job on a small text report and a Settings_Row settings file made here, under the root the
 ''' program computes under Mono (MONO_IOMAP=all maps "\Dorvitia Stream\..." to "/Dorvitia Stream/...").
 ''' </summary>
@@ -49,13 +31,7 @@ Public Class ConversionTests
     End Function
 
     Private Shared Function Convert(ByVal log As Boolean, ByVal ParamArray args() As String) As String
-        Dim d As AppDomain = AppDomain.CreateDomain("SolmeVio", Nothing, AppDomain.CurrentDomain.SetupInformation)
-        Try
-            Dim r As Runner = CType(d.CreateInstanceAndUnwrap(GetType(Runner).Assembly.FullName, GetType(Runner).FullName), Runner)
-            Return r.Run(args, log)
-        Finally
-            AppDomain.Unload(d)
-        End Try
+        Return SolmeVioBehindCheck.Convert(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SolmeVio.exe"), log, args)
     End Function
 
     ''' <summary>A fresh folder for one job, with in/ and out/.</summary>

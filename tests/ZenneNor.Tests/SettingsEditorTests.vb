@@ -2,20 +2,6 @@ Imports System.Reflection
 Imports ZenneNor
 
 ''' <summary>
-''' Runs SolmeVio's conversion as its Main does once the licence check has passed (Set_Paths, then
-''' Run_Conversion), in an application domain of its own: its module keeps state between runs.
-''' </summary>
-Public Class SolmeVioConversion
-    Inherits MarshalByRefObject
-
-    Public Sub Run(ByVal args() As String)
-        Dim m As Type = Assembly.Load("SolmeVio").GetType("SolmeVio.Module1")
-        m.GetMethod("Set_Paths").Invoke(Nothing, Nothing)
-        m.GetMethod("Run_Conversion").Invoke(Nothing, New Object() {args})
-    End Sub
-End Class
-
-''' <summary>
 ''' The text-report settings editor (frmSettings, with frmSelection, frmFldOrder and frmDelChgOrd)
 ''' and the list-of-values editor (frmListValues), opened from the main window's Tools menu. Each
 ''' test starts behind the licence check: it sets the flag a passed check leaves on frmStart.
@@ -158,13 +144,8 @@ Public Class SettingsEditorTests
         Assert.Equal("Description=1", Labels("DetailColumn"))
         Assert.Contains("SALES REPORT###Sales", titles)
 
-        Dim d As AppDomain = AppDomain.CreateDomain("SolmeVio", Nothing, AppDomain.CurrentDomain.SetupInformation)
-        Try
-            Dim c As SolmeVioConversion = CType(d.CreateInstanceAndUnwrap(GetType(SolmeVioConversion).Assembly.FullName, GetType(SolmeVioConversion).FullName), SolmeVioConversion)
-            c.Run(New String() {"XML", report.Replace("/", "\"), (Root & "/SetFiles/z8_Settings_XML.xml").Replace("/", "\"), (Work & "/out").Replace("/", "\"), ""})
-        Finally
-            AppDomain.Unload(d)
-        End Try
+        SolmeVioBehindCheck.Convert(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SolmeVio.exe"), False,
+            {"XML", report.Replace("/", "\"), (Root & "/SetFiles/z8_Settings_XML.xml").Replace("/", "\"), (Work & "/out").Replace("/", "\"), ""})
         Dim xml As New DataSet
         xml.ReadXml(Work & "/out/SALES REPORT Sales.xml")
         Assert.Equal({"Widget", "Gadget"}, xml.Tables("detail_values").Select().Select(Function(r) CStr(r("Description"))).ToArray())
