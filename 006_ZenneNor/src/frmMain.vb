@@ -18,13 +18,10 @@ Friend Class frmMain
 	End Sub
 #Region "Upgrade Support "
 	Private Shared m_vb6FormDefInstance As frmMain
-	Private Shared m_InitializingDefInstance As Boolean
 	Public Shared Property DefInstance() As frmMain
 		Get
 			If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
-				m_InitializingDefInstance = True
 				m_vb6FormDefInstance = New frmMain
-				m_InitializingDefInstance = False
 			End If
 			DefInstance = m_vb6FormDefInstance
 		End Get
