@@ -157,15 +157,14 @@ Partial Module Module1
         DCNT2 = 0
         Do
             DGet = LineInput(3)
-            ' Only during the first 20 reads, a line that equals the header text, or contains the
-            ' trimmed 20 characters of SelText starting at 11, is replaced by the next line. Only
-            ' one line is skipped per read.
+            ' Only during the first 20 reads, a line that contains the trimmed 20 characters of
+            ' SelText starting at 11 (the File Identifier) is replaced by the next line, then a line
+            ' that equals the header text by the one after it.
             If DCNT2 < 20 Then
                 DCNT2 = DCNT2 + 1
+                If InStr(DGet, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then DGet = LineInput(3)
                 If DGet = Mid(STV(1).SelText, 32) Then
                     DGet = LineInput(3)
-                Else
-                    If InStr(DGet, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then DGet = LineInput(3)
                 End If
             End If
 
@@ -312,10 +311,9 @@ Partial Module Module1
             ' Same first-20-lines header skip as in CreateCSV.
             If DCNT2 < 20 Then
                 DCNT2 = DCNT2 + 1
+                If InStr(DGet, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then DGet = LineInput(3)
                 If DGet = Mid(STV(1).SelText, 32) Then
                     DGet = LineInput(3)
-                Else
-                    If InStr(DGet, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then DGet = LineInput(3)
                 End If
             End If
 

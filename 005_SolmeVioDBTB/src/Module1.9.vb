@@ -132,9 +132,10 @@ Partial Module Module1
 			line = LineInput(3)
 			If Lx < 20 Then
 				Lx = Lx + 1
-				If line = Mid(STV(1).SelText, 32) Then
+				If InStr(line, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
 					line = LineInput(3)
-				ElseIf InStr(line, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
+				End If
+				If line = Mid(STV(1).SelText, 32) Then
 					line = LineInput(3)
 				End If
 			End If
@@ -251,9 +252,10 @@ Partial Module Module1
 			line = LineInput(3)
 			If Lx < 20 Then
 				Lx = Lx + 1
-				If line = Mid(STV(1).SelText, 32) Then
+				If InStr(line, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
 					line = LineInput(3)
-				ElseIf InStr(line, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
+				End If
+				If line = Mid(STV(1).SelText, 32) Then
 					line = LineInput(3)
 				End If
 

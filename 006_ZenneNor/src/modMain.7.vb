@@ -83,9 +83,10 @@ Partial Module modMain
             If n < 20 Then
                 n = n + 1
                 'Eliminates column names that may occur at top of new page--needed since these have different positions.
-                If TextLine = Mid(STV(1).SelText, 32) Then
+                If InStr(TextLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
                     TextLine = LineInput(3)
-                ElseIf InStr(TextLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
+                End If
+                If TextLine = Mid(STV(1).SelText, 32) Then
                     TextLine = LineInput(3)
                 End If
             End If
@@ -264,9 +265,10 @@ Partial Module modMain
             TextLine = LineInput(3)
             If lcounter < 20 Then
                 lcounter = lcounter + 1
-                If TextLine = Mid(STV(1).SelText, 32) Then
+                If InStr(TextLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
                     TextLine = LineInput(3)
-                ElseIf InStr(TextLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
+                End If
+                If TextLine = Mid(STV(1).SelText, 32) Then
                     TextLine = LineInput(3)
                 End If
             End If

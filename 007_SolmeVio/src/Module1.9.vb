@@ -188,12 +188,11 @@ Partial Module Module1
             ' check if line is first line of report
             If IChk < 20 Then
                 IChk = IChk + 1
+                If InStr(DCurLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
+                    DCurLine = LineInput(3)
+                End If
                 If DCurLine = Mid(STV(1).SelText, 32) Then
                     DCurLine = LineInput(3)
-                Else
-                    If InStr(DCurLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
-                        DCurLine = LineInput(3)
-                    End If
                 End If
 
             End If
@@ -363,12 +362,11 @@ Partial Module Module1
             ' check if line is first line of report
             If IChk < 20 Then
                 IChk = IChk + 1
+                If InStr(DCurLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
+                    DCurLine = LineInput(3)
+                End If
                 If DCurLine = Mid(STV(1).SelText, 32) Then
                     DCurLine = LineInput(3)
-                Else
-                    If InStr(DCurLine, Trim(Mid(STV(1).SelText, 11, 20))) > 0 Then
-                        DCurLine = LineInput(3)
-                    End If
                 End If
 
             End If

@@ -76,11 +76,11 @@ Public Class ConversionTests
         Return f & "/in/sv007_sales.txt"
     End Function
 
-    ''' <summary>A comma-delimited export and the Delimited_ layout that matches it.</summary>
+    ''' <summary>A comma-delimited export under a heading, and the Delimited_ layout that takes that heading as its File Identifier.</summary>
     Private Shared Function OrdersExport(ByVal f As String) As String
-        File.WriteAllText(f & "/in/sv007_orders.csv", "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
+        File.WriteAllText(f & "/in/sv007_orders.csv", "ORDERS EXPORT 2026" & vbCrLf & "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
         Dim t As DataTable = SettingsTable()
-        Dim title As String = "Delimited_" & "ORDER_ID,NAME".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
+        Dim title As String = "Delimited_" & "ORDERS EXPORT 2026".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
         t.Rows.Add(title, "", "Title", title, "1", "1", "1", "0", "Orders", ",", "1;2;3", "0", "0")
         t.DataSet.WriteXml(f & "/orders_settings.xml")
         Return f & "/in/sv007_orders.csv"

@@ -166,4 +166,22 @@ Public Class SolmeVioDBTests
         Assert.Contains("DB_Export 2", File.ReadAllText(Root & "/Log/FSI_Runtime_DB.log"))
         Assert.Equal(0, Rows("SELECT * FROM fileslist").Rows.Count)
     End Sub
+
+    ' A delimited export whose File Identifier is the heading right above its labels line.
+    <Fact>
+    Public Sub DelimitedFileUnderAHeadingConvertsItsDataRowsOnly()
+        File.WriteAllText(Root & "/in/orders.csv", "ORDERS EXPORT 2026" & vbCrLf & "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
+        File.SetLastWriteTime(Root & "/in/orders.csv", Now.AddHours(-1))
+        Dim ds As New DataSet("Settings_XML")
+        Dim t As DataTable = ds.Tables.Add("Settings_Row")
+        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
+                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
+            t.Columns.Add(c)
+        Next
+        Dim title As String = "Delimited_" & "ORDERS EXPORT 2026".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
+        t.Rows.Add(title, "", "Title", title, "1", "1", "1", "0", "Orders", ",", "1;2;3", "0", "0")
+        ds.WriteXml(Root & "/orders_settings.xml")
+        Convert("CSV", Root & "\in\orders.csv", Root & "\orders_settings.xml", Root & "\out", "", "", "", "FSI_DB")
+        Assert.Equal({"ORDER_ID,NAME,AMOUNT", "1,Apple,3.5", "2,Pear,4"}, File.ReadAllLines(Root & "/out/Delimited_Orders.csv"))
+    End Sub
 End Class

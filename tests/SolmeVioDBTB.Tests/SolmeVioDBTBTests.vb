@@ -159,4 +159,22 @@ Public Class SolmeVioDBTBTests
         RunConversion("XML", " ", "A100 12 150.50")
         Assert.False(File.Exists(OutDir & "/TB005 STOCK REPORT Stock.xml"))
     End Sub
+
+    ' A delimited export whose File Identifier is the heading right above its labels line.
+    <Fact>
+    Public Sub DelimitedFileUnderAHeadingFillsItsTableWithTheDataRowsOnly()
+        File.WriteAllText(InDir & "/tb005_orders.csv", "ORDERS EXPORT 2026" & vbCrLf & "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
+        File.SetLastWriteTime(InDir & "/tb005_orders.csv", Now.AddHours(-1))
+        Dim ds As New DataSet("Settings_XML")
+        Dim t As DataTable = ds.Tables.Add("Settings_Row")
+        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
+                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
+            t.Columns.Add(c)
+        Next
+        Dim title As String = "Delimited_" & "ORDERS EXPORT 2026".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
+        t.Rows.Add(title, "", "Title", title, 1, 1, 1, 0, "TB005_Orders", ",", "1;2;3", 0, 0)
+        ds.WriteXml(InDir & "/TB005_Orders.xml")
+        SolmeVio_DB_TB.Module1.Main_Run({"XML", InDir & "\tb005_orders.csv", InDir & "/TB005_Orders.xml", OutDir, "", "", "", Code, "", ""})
+        Assert.Equal({"1|Apple|3.5", "2|Pear|4"}, Rows("SELECT [ORDER_ID],[NAME],[AMOUNT] FROM Delimited_TB005_Orders ORDER BY [ORDER_ID]"))
+    End Sub
 End Class

@@ -172,6 +172,14 @@ Public Class MainScreenTests
                          End Sub)
         Click(c.cmdAddFields)
         Assert.Equal("Name,City,Amount", c.txtTextSelection.Text)
+        ' The File Identifier is the heading right above the labels line.
+        FormTest.RunOnUi(Sub()
+                             c.Grid1.Row = 1
+                             c.Grid1.Col = 1
+                             c.Grid1.ColSel = 18
+                         End Sub)
+        Click(c.cmdSearchCriteria)
+        Assert.Equal("ORDERS EXPORT 2026", c.txtSearch.Text)
         FormTest.RunOnUi(Sub() c.txtCSVTitle.Text = "Orders")
         Assert.Equal({"5 text lines have been verified and 4 delimited text lines match the Fields Labels"}, Click(c.cmdAdd))
 
@@ -183,7 +191,7 @@ Public Class MainScreenTests
         Click(c.cmdSaveSettings)
         Dim Saved As String() = File.ReadAllLines(Out("SetFiles/DorvitiaSet.fss"))
         Assert.Equal(9, Saved.Length)
-        Assert.Equal(Q("Title") & "," & Q("Delimited_Name,City,Amount    _Name,City,Amount") & ",0,0,0,0," & Q("Orders") & "," & Q(",") & "," & Q("2;1;3") & ",0,0", Saved(0))
+        Assert.Equal(Q("Title") & "," & Q("Delimited_ORDERS EXPORT 2026  _Name,City,Amount") & ",0,0,0,0," & Q("Orders") & "," & Q(",") & "," & Q("2;1;3") & ",0,0", Saved(0))
 
         ' CreateDTD is "yes" in FSI_Parameters.
         Click(c.cmdCSV_XML)
