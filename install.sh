@@ -15,13 +15,27 @@ for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integr
   done
   cp -rf SetFiles/. "$root/SetFiles/"
 done
+# ZenneNor is where these settings are edited: in the root of the program that reads each one, the file (or the
+# TableType folder) is a link to ZenneNor's. A TableType folder of an earlier install hands its files on to ZenneNor's;
+# a re-install keeps what ZenneNor's holds.
+zn="/Dorvitia Stream/ZenneNor"
+int="/Dorvitia Stream/Dorvitia Stream Integration"
+for f in "$int/SetFiles/FSI_Connection.xml" "$int/SetFiles/ListOfValues.xml" "$int/SetFiles/HtmlPages.xml" \
+         "/DorvaDex/DorvaDex Integration/SetFiles/BatchList.xml"; do
+  ln -sf "$zn/SetFiles/${f##*/}" "$f"
+done
+if [ ! -L "$int/DataType/TableType" ]; then
+  cp -rn "$int/DataType/TableType/." "$zn/DataType/TableType/"
+  rm -rf "$int/DataType/TableType"
+fi
+ln -sfn "$zn/DataType/TableType" "$int/DataType/TableType"
 # The folders ZenneNor's exports write to.
 for d in XMLOutput/XSLT HTMLOutput Dataset PDF ExcelOutput Word; do
   mkdir -p "/Dorvitia Stream/ZenneNor/$d"
 done
 # The conversion records database that SetFiles/FSI_Connection.xml names (tables of SetFiles/FSI_Database.sql),
 # made once: a later install keeps its rows.
-db="/Dorvitia Stream/Dorvitia Stream Integration/SetFiles/FSI_Records.db"
+db="$int/SetFiles/FSI_Records.db"
 [ -f "$db" ] || isql -b -k "Driver=SQLite3;Database=$db" < SetFiles/FSI_Database.sql > /dev/null
 # DorvaDex's tick starts "C:\Program Files\DorvaDex\DorvaDex Integration\Batch\Batch_FS_Service.bat"; under Mono that
 # is the folder C: under the service's working folder, the DorvaDex root as the README starts it: link it to Batch there.
