@@ -17,8 +17,10 @@ Public Class SettingsEditorTests
         Directory.CreateDirectory("/Dorvitia Stream/Dorvitia Stream Integration/Log")
         Directory.CreateDirectory("/Dorvitia Stream/Dorvitia Stream Integration/InputFiles")
         Directory.CreateDirectory("/Dorvitia Stream/Dorvitia Stream Integration/SetFiles")
+        ' The shipped files (after install.sh, ListOfValues.xml there is a link to ZenneNor's).
+        Dim repo As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../.."))
         For Each f As String In {"FSI_Parameters.xml", "ListOfValues.xml", "Certified_Reports.xml"}
-            File.Copy(Root & "/SetFiles/" & f, "/Dorvitia Stream/Dorvitia Stream Integration/SetFiles/" & f, True)
+            File.Copy(Path.Combine(repo, "SetFiles", f), "/Dorvitia Stream/Dorvitia Stream Integration/SetFiles/" & f, True)
         Next
         If Directory.Exists(Work) Then Directory.Delete(Work, True)
         Directory.CreateDirectory(Work & "/out")
