@@ -86,16 +86,6 @@ Public Class ConversionTests
         Return f & "/in/sv007_orders.csv"
     End Function
 
-    Private Shared Function SettingsTable() As DataTable
-        Dim ds As New DataSet("Settings_XML")
-        Dim t As DataTable = ds.Tables.Add("Settings_Row")
-        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
-                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
-            t.Columns.Add(c)
-        Next
-        Return t
-    End Function
-
     <Fact>
     Public Sub FixedReportToXml()
         Dim f As String = Folder("xml")

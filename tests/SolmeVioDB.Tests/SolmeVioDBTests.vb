@@ -80,12 +80,7 @@ Public Class SolmeVioDBTests
     Private Shared Sub Files(ByVal customerLabel As String, ByVal invoiceLabel As String)
         File.WriteAllText(Root & "/in/sales.txt", Report)
         File.SetLastWriteTime(Root & "/in/sales.txt", Now.AddHours(-1))
-        Dim ds As New DataSet("Settings_XML")
-        Dim t As DataTable = ds.Tables.Add("Settings_Row")
-        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
-                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
-            t.Columns.Add(c)
-        Next
+        Dim t As DataTable = SettingsTable()
         Dim key As String = "SALES REPORT"
         t.Rows.Add(key, "", "Title", key, "1", "1", "12", "0", "Sales", "", "", "0", "0")
         t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
@@ -98,7 +93,7 @@ Public Class SolmeVioDBTests
         t.Rows.Add(key, "", "DetailColumn", "", "6", "36", "11", "0", "Amount", "", "", "0", "6")
         t.Rows.Add(key, "", "FooterPivot", "TOTAL", "9", "1", "5", "0", "", "", "", "0", "0")
         t.Rows.Add(key, "", "FooterRef", "", "9", "36", "10", "0", "Total", "", "", "0", "7")
-        ds.WriteXml(Root & "/sales_settings.xml")
+        t.DataSet.WriteXml(Root & "/sales_settings.xml")
     End Sub
 
     Private Shared Function Args(ByVal type As String, ByVal code As String) As String()
@@ -172,15 +167,10 @@ Public Class SolmeVioDBTests
     Public Sub DelimitedFileUnderAHeadingConvertsItsDataRowsOnly()
         File.WriteAllText(Root & "/in/orders.csv", "ORDERS EXPORT 2026" & vbCrLf & "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
         File.SetLastWriteTime(Root & "/in/orders.csv", Now.AddHours(-1))
-        Dim ds As New DataSet("Settings_XML")
-        Dim t As DataTable = ds.Tables.Add("Settings_Row")
-        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
-                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
-            t.Columns.Add(c)
-        Next
+        Dim t As DataTable = SettingsTable()
         Dim title As String = "Delimited_" & "ORDERS EXPORT 2026".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
         t.Rows.Add(title, "", "Title", title, "1", "1", "1", "0", "Orders", ",", "1;2;3", "0", "0")
-        ds.WriteXml(Root & "/orders_settings.xml")
+        t.DataSet.WriteXml(Root & "/orders_settings.xml")
         Convert("CSV", Root & "\in\orders.csv", Root & "\orders_settings.xml", Root & "\out", "", "", "", "FSI_DB")
         Assert.Equal({"ORDER_ID,NAME,AMOUNT", "1,Apple,3.5", "2,Pear,4"}, File.ReadAllLines(Root & "/out/Delimited_Orders.csv"))
     End Sub

@@ -59,12 +59,7 @@ Public Class SolmeVioDBTBTests
 
     ' The layout as ZenneNor saves it (Settings_Row, 13 columns read by position).
     Private Sub WriteSettings()
-        Dim ds As New DataSet("Settings_XML")
-        Dim t As DataTable = ds.Tables.Add("Settings_Row")
-        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
-                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
-            t.Columns.Add(c)
-        Next
+        Dim t As DataTable = SettingsTable()
         Dim title As String = "TB005 STOCK REPORT"
         t.Rows.Add(title, "Stock", "Title", title, 1, 1, 18, 0, "Stock", "", "", 0, 0)
         t.Rows.Add(title, "Stock", "HeaderPivot", "Region:", 2, 1, 7, 0, "", "", "", 0, 0)
@@ -73,7 +68,7 @@ Public Class SolmeVioDBTBTests
         t.Rows.Add(title, "Stock", "DetailColumn", "A100", 4, 6, 4, 0, "Code", "", "", 0, 1)
         t.Rows.Add(title, "Stock", "DetailColumn", "12", 4, 10, 6, 0, "Qty", "", "", 0, 2)
         t.Rows.Add(title, "Stock", "DetailColumn", "150.50", 4, 16, 9, 0, "Amount", "", "", 0, 3)
-        ds.WriteXml(InDir & "/TB005_Settings.xml")
+        t.DataSet.WriteXml(InDir & "/TB005_Settings.xml")
     End Sub
 
     ' Writes the report (one LN line per item) and runs the conversion as the batch line does.
@@ -165,15 +160,10 @@ Public Class SolmeVioDBTBTests
     Public Sub DelimitedFileUnderAHeadingFillsItsTableWithTheDataRowsOnly()
         File.WriteAllText(InDir & "/tb005_orders.csv", "ORDERS EXPORT 2026" & vbCrLf & "ORDER_ID,NAME,AMOUNT" & vbCrLf & "1,Apple,3.5" & vbCrLf & "2,Pear,4" & vbCrLf)
         File.SetLastWriteTime(InDir & "/tb005_orders.csv", Now.AddHours(-1))
-        Dim ds As New DataSet("Settings_XML")
-        Dim t As DataTable = ds.Tables.Add("Settings_Row")
-        For Each c As String In {"Report_Title", "Report_MyTitle", "Sel_Type", "Sel_Text", "Sel_Row", "Sel_Col", "Sel_Len",
-                                 "Nbr_Char", "Sel_Label", "List_Name", "Sel_Ref", "Ref_Rows", "Ord_Nbr"}
-            t.Columns.Add(c)
-        Next
+        Dim t As DataTable = SettingsTable()
         Dim title As String = "Delimited_" & "ORDERS EXPORT 2026".PadRight(20) & "_ORDER_ID,NAME,AMOUNT"
         t.Rows.Add(title, "", "Title", title, 1, 1, 1, 0, "TB005_Orders", ",", "1;2;3", 0, 0)
-        ds.WriteXml(InDir & "/TB005_Orders.xml")
+        t.DataSet.WriteXml(InDir & "/TB005_Orders.xml")
         SolmeVio_DB_TB.Module1.Main_Run({"XML", InDir & "\tb005_orders.csv", InDir & "/TB005_Orders.xml", OutDir, "", "", "", Code, "", ""})
         Assert.Equal({"1|Apple|3.5", "2|Pear|4"}, Rows("SELECT [ORDER_ID],[NAME],[AMOUNT] FROM Delimited_TB005_Orders ORDER BY [ORDER_ID]"))
     End Sub
