@@ -117,61 +117,6 @@ Partial Public Class frmSettings
             MessageBox.Show(excep.ToString())
         End Try
     End Sub
-    Private Sub frmSettings_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Resize
-        On Error Resume Next
-    End Sub
-    ''' <summary>
-    ''' Makes Ncol+1 columns and Nrow+1 rows; row 0 numbers the character positions and column 0
-    ''' the lines (RowStatus writes the selection types there).
-    ''' </summary>
-    Public Sub GridFormat(ByRef Gridx As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef Ncol As Short, ByRef Nrow As Short, ByRef GWidth As Short, ByRef GHeight As Short)
-        Dim i As Short
-        Try
-            Gridx.set_Cols(0, Ncol + 1)
-            Gridx.Rows = Nrow + 1
-            frmSettings_Resize(Me, New System.EventArgs())
-            With Gridx
-                .Width = GWidth
-                .Height = GHeight
-                .set_ColWidth(0, 0, 1200)
-                For i = 1 To Ncol
-                    .set_ColWidth(i, 0, 200)
-                    .Col = i
-                    .Row = 0
-                    .CellFontSize = 5
-                    .Text = CStr(i)
-                Next
-                For i = 1 To Nrow
-                    .set_RowHeight(i, 200)
-                    .Col = 0
-                    .Row = i
-                    .CellAlignment = 1
-                    .CellFontSize = 7
-                    .Text = CStr(i)
-                Next
-            End With
-        Catch excep As Exception
-            MessageBox.Show(excep.ToString())
-        End Try
-    End Sub
-    ''' <summary>
-    ''' Joins the cell texts of row Rowx from FromCol to ToCol; it moves the grid's Row and Col.
-    ''' </summary>
-    Function BuildString(ByRef Gridx As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef Rowx As Short, ByRef FromCol As Short, ByRef ToCol As Short) As String
-        Dim J As Short
-        Try
-            BuildString = ""
-            With Gridx
-                .Row = Rowx
-                For J = FromCol To ToCol
-                    .Col = J
-                    BuildString = BuildString & .Text
-                Next J
-            End With
-        Catch excep As Exception
-            MessageBox.Show(excep.ToString())
-        End Try
-    End Function
     ''' <summary>
     ''' The cells selected on one line become VarSTY (row, first column, length, text) and
     ''' frmSelection opens on it.

@@ -194,6 +194,66 @@ Partial Module modMain
         Next iCol
 
     End Sub
+    ''' <summary>
+    ''' Makes Ncol+1 columns and Nrow+1 rows so that row 0 and column 0 can act as headers. The
+    ''' Short parameters mean callers' Integer and Double values are converted on the way in.
+    ''' Used by frmCsvSettings and frmSettings.
+    ''' </summary>
+    Public Sub GridFormat(ByRef Gridx As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef Ncol As Short, ByRef Nrow As Short, ByRef GWidth As Short, ByRef GHeight As Short)
+        '*******************************************************************************
+        ' Set up properties for the grid
+        '*******************************************************************************
+        Dim j, i As Short
+        Try
+            'initialize the grid
+            Gridx.set_Cols(0, Ncol + 1)
+            Gridx.Rows = Nrow + 1
+            With Gridx
+                .Width = GWidth
+                .Height = GHeight
+                ' set column heading width 
+                .set_ColWidth(0, 0, 1200)
+                For i = 1 To Ncol
+                    .set_ColWidth(i, 0, 200)
+                    .Col = i
+                    .Row = 0
+                    .CellFontSize = 5
+                    ' The header row shows the character position of each column.
+                    .Text = CStr(i)
+                Next
+                For i = 1 To Nrow
+                    .set_RowHeight(i, 200)
+                    .Col = 0
+                    .Row = i
+                    .CellAlignment = 1
+                    .CellFontSize = 7
+                    .Text = CStr(i)
+                Next
+            End With
+        Catch excep As Exception
+            MessageBox.Show(excep.ToString())
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Rebuilds a piece of an original line by joining cell texts in row Rowx from FromCol to ToCol
+    ''' inclusive. It moves the grid's current Row and Col as it goes, so callers read Col and
+    ''' ColSel before calling it.
+    ''' </summary>
+    Public Function BuildString(ByRef Gridx As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef Rowx As Short, ByRef FromCol As Short, ByRef ToCol As Short) As String
+        Dim J As Short
+        Try
+            BuildString = ""
+            With Gridx
+                .Row = Rowx
+                For J = FromCol To ToCol
+                    .Col = J
+                    BuildString = BuildString & .Text
+                Next J
+            End With
+        Catch excep As Exception
+            MessageBox.Show(excep.ToString())
+        End Try
+    End Function
     ' Purpose: Build an array of List Of Values
     Public Sub BuildListOfValues(ByRef TextList As String)
 
