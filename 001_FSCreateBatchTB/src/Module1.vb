@@ -155,6 +155,12 @@ Module Module1
                 FileClose(5)
             End If
         Catch ex As Exception
+            FileClose(5)
+            Environment.ExitCode = 1
+            Try
+                If bFile <> "" AndAlso System.IO.File.Exists(bFile) Then System.IO.File.Delete(bFile)
+            Catch
+            End Try
         End Try
 
         ' Empties the data set read from the settings file once the script has been written or
