@@ -37,8 +37,3 @@ done
 # made once: a later install keeps its rows.
 db="$int/SetFiles/FSI_Records.db"
 [ -f "$db" ] || isql -b -k "Driver=SQLite3;Database=$db" < SetFiles/FSI_Database.sql > /dev/null
-# DorvaDex's tick starts "C:\Program Files\DorvaDex\DorvaDex Integration\Batch\Batch_FS_Service.bat"; under Mono that
-# is the folder C: under the service's working folder, the DorvaDex root as the README starts it: link it to Batch there.
-dvx="/DorvaDex/DorvaDex Integration"
-mkdir -p "$dvx/C:/Program Files/DorvaDex/DorvaDex Integration"
-ln -sfn "$dvx/Batch" "$dvx/C:/Program Files/DorvaDex/DorvaDex Integration/Batch"

@@ -124,7 +124,11 @@ Public Class Service1
                 ' and is deleted, while one at 3 hours stays.
                 Dim days As Long = DateDiff(DateInterval.Hour, oFile.LastWriteTime, Now())
                 If days > 3 Then
-                    Kill(strFile)
+                    Try
+                        Kill(strFile)
+                    Catch ex As Exception
+
+                    End Try
                 End If
 
                 NAME = Dir()
@@ -143,7 +147,7 @@ Public Class Service1
             ' spaces and hidden by AppWinStyle.Hide; with 3 or more nothing starts.
             If Num < 3 Then
                 '_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_
-                Process = Shell("""" & "C:\Program Files\DorvaDex\DorvaDex Integration\Batch\Batch_FS_Service.bat" & """", AppWinStyle.Hide)
+                Process = Shell("""" & Working_Path & "\Batch\Batch_FS_Service.bat" & """", AppWinStyle.Hide)
 
             End If
 

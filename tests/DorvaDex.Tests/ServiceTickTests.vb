@@ -1,10 +1,10 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Runs DorvaDex's timer ticks on Running_ markers made here in the InputFiles folder the service
-' computes under Mono. The tick Shells "C:\Program Files\DorvaDex\DorvaDex Integration\Batch\
-' Batch_FS_Service.bat", which Mono finds under a folder named C: in the working folder: the test
-' works in its own folder and puts an executable #!/bin/sh script there (no cmd.exe runs a .bat),
-' which leaves a "started" file. The 30-second interval is shortened so the ticks come quickly.
+' computes under Mono. The tick Shells <root>\Batch\Batch_FS_Service.bat, under Mono
+' /DorvaDex/DorvaDex Integration/Batch: the test puts an executable #!/bin/sh script there (no
+' cmd.exe runs a .bat), which leaves a "started" file in its own folder. The 30-second interval is
+' shortened so the ticks come quickly.
 Public Class ServiceTickTests
     Const Inputs As String = "/DorvaDex/DorvaDex Integration/InputFiles"
     Const Work As String = "/tmp/dorvadex_test"
@@ -33,8 +33,10 @@ Public Class ServiceTickTests
         Marker("Running_dvx_b.txt", 0)
         Marker("Running_dvx_c.txt", 0)
         If Directory.Exists(Work) Then Directory.Delete(Work, True)
-        Dim batch As String = Work & "/C:/Program Files/DorvaDex/DorvaDex Integration/Batch"
+        Directory.CreateDirectory(Work)
+        Dim batch As String = "/DorvaDex/DorvaDex Integration/Batch"
         Directory.CreateDirectory(batch)
+        Dim before As Byte() = If(File.Exists(batch & "/Batch_FS_Service.bat"), File.ReadAllBytes(batch & "/Batch_FS_Service.bat"), Nothing)
         File.WriteAllText(batch & "/Batch_FS_Service.bat", "#!/bin/sh" & vbLf & "touch " & Work & "/started" & vbLf)
         Process.Start("chmod", "+x """ & batch & "/Batch_FS_Service.bat""").WaitForExit()
         Dim keep As String = Environment.CurrentDirectory
@@ -58,6 +60,11 @@ Public Class ServiceTickTests
         Finally
             svc.Dispose()
             Environment.CurrentDirectory = keep
+            If before Is Nothing Then
+                File.Delete(batch & "/Batch_FS_Service.bat")
+            Else
+                File.WriteAllBytes(batch & "/Batch_FS_Service.bat", before)
+            End If
             For Each f As String In Directory.GetFiles(Inputs, "Running_dvx_*")
                 File.Delete(f)
             Next
