@@ -43,6 +43,7 @@ Partial Module Module1
             FileClose(3)
 
         Catch e As Exception
+            FileClose(5, 3)
             If GenerateLog Then
                 FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
                 PrintLine(12, "DB_Export")
