@@ -62,6 +62,7 @@ Partial Module Module1
                 FileClose(3)
             End If
         Catch ex As Exception
+            FileClose(5, 3)
             ' Logging pattern used throughout: when GenerateLog is True, the stage label, the
             ' current time and the exception message are appended to the LogRuntime file through
             ' file number 12.
@@ -167,8 +168,8 @@ Partial Module Module1
                 ' 0 and real keys start at index 1.
                 ReDim vDoc(0)
 
-                ' Set once before the loop and never reset, so after one header whose doc_nbr
-                ' equals fs_field6, every later document is also handled in merged mode.
+                ' Reset for every header below, so merged mode applies only to a document whose
+                ' first header has doc_nbr equal to fs_field6.
                 MCD_DATASET = False
 
                 ' TNBR, TCODE and FS_F1 to FS_F6 are declared outside this loop, so a column
@@ -187,6 +188,7 @@ Partial Module Module1
 
                     ' Example of the merged-mode test: doc_nbr "1001" with fs_field6 "1001" turns
                     ' merged mode on; doc_nbr "1001" with fs_field6 "1002" does not.
+                    MCD_DATASET = False
                     If TNBR = FS_F6 Then
                         MCD_DATASET = True
                     End If
@@ -404,11 +406,17 @@ Partial Module Module1
                             objCommand1.Parameters.AddWithValue("where_doc_nbr", TNBR & "")
                             objCommand1.CommandText = CodeCode
                             ' cx receives the affected row count, but nothing tests it. The INSERT
-                            ' below runs either way, and errors from both statements end in their
-                            ' empty Catch blocks.
+                            ' below runs either way; errors from the UPDATE are logged, and those
+                            ' from the INSERT end in its empty Catch block.
                             cx = objCommand1.ExecuteNonQuery()
                         Catch ex As Exception
-
+                            If GenerateLog = True Then
+                                FileOpen(12, LogRuntime, OpenMode.Append)
+                                PrintLine(12, "DB_Dataset_Export 3")
+                                PrintLine(12, Now)
+                                PrintLine(12, ex.Message)
+                                FileClose(12)
+                            End If
                         End Try
 
                         Try
@@ -416,15 +424,18 @@ Partial Module Module1
                             ' The sixth column is file_dataset for DATASET or file_load for XML.
                             ' Both receive datafile, which is bound sixth by position under the
                             ' label file_content.
-                            If filetype = "DATASET" Then CodeCode = "INSERT INTO " & F_Table & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[load_type],[file_dataset],"
-                            If filetype = "XML" Then CodeCode = "INSERT INTO " & F_Table & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[load_type],[file_load],"
-                            CodeCode = CodeCode & "[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
+                            CodeCode = "INSERT INTO " & F_Table & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[load_type],"
+                            If filetype = "DATASET" Then CodeCode = CodeCode & "[file_dataset],"
+                            If filetype = "XML" Then CodeCode = CodeCode & "[file_load],"
+                            CodeCode = CodeCode & "[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?"
+                            If filetype = "DATASET" Or filetype = "XML" Then CodeCode = CodeCode & ", ?"
+                            CodeCode = CodeCode & ")"
                             objCommand1.Parameters.AddWithValue("fs_date", CStr(Now))
                             objCommand1.Parameters.AddWithValue("doc_name", save_doc & "")
                             objCommand1.Parameters.AddWithValue("doc_nbr", TNBR & "")
                             objCommand1.Parameters.AddWithValue("addr_code", TCODE & "")
                             objCommand1.Parameters.AddWithValue("load_type", filetype & "")
-                            objCommand1.Parameters.AddWithValue("file_content", datafile & "")
+                            If filetype = "DATASET" Or filetype = "XML" Then objCommand1.Parameters.AddWithValue("file_content", datafile & "")
                             objCommand1.Parameters.AddWithValue("fs_field1", FS_F1 & "")
                             objCommand1.Parameters.AddWithValue("fs_field2", FS_F2 & "")
                             objCommand1.Parameters.AddWithValue("fs_field3", FS_F3 & "")
@@ -449,6 +460,7 @@ Partial Module Module1
                 End If
             End Try
 
+            objCommand1.Connection.Close()
             objCommand1.Dispose()
 
         Else
@@ -524,6 +536,7 @@ Partial Module Module1
                 ' Runs on both success and failure, so the connection is closed and DS cleared
                 ' either way.
                 objConnection.Close()
+                objCommand1.Connection.Close()
                 DS.Clear()
             End Try
         End If
