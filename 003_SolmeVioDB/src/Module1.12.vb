@@ -74,7 +74,17 @@ Partial Module Module1
                 RST0031P.Close()
             End If
         Catch ex As Exception
-
+            If (RST0031P IsNot Nothing) Then
+                RST0031P.Close()
+            End If
+            If GenerateLog Then
+                FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
+                PrintLine(12, "DB_Documents 1")
+                PrintLine(12, Now)
+                PrintLine(12, ex.Message)
+                FileClose(12)
+            End If
+            Exit Sub
         End Try
         Try
             'addr_code, file_load, doc_name
@@ -153,6 +163,7 @@ Partial Module Module1
                 ' The second pass reads the same file as plain lines on file number 3, so it
                 ' depends on each tag of interest sitting on its own line.
                 FileOpen(3, outfile, OpenMode.Input)
+                Try
 
                 Do
                     'Reads a line & takes what order header/body/footer
@@ -181,7 +192,7 @@ Partial Module Module1
                     If InStr(ls_file, "</subreport>") > 0 Then
                         Dim New_flag As Boolean
                         New_flag = False
-                        subreport_str = ""
+                        If Mid(new_record, Docs, 1) = "1" Then subreport_str = ""
                         ' The flags at Docs and Docs+1 choose the output. With "1011": subreport 1
                         ' reads "1","0" and only starts a document; subreport 2 reads "0","1" and
                         ' is closed with its details, footer and doc_end; subreport 3 reads
@@ -207,7 +218,7 @@ Partial Module Module1
                         ' so headings and labels are not added again.
                         If Mid(new_record, Docs, 1) = "0" Then
                             If Mid(new_record, Docs + 1, 1) = "1" Then
-                                subreport_str = doc_str & details_str & footer_str & doc_end
+                                subreport_str = subreport_str & details_str & footer_str & doc_end
 
                                 If GetFSISetting("Encoding") <> "" Then subreport_str = Replace(subreport_str, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone")
 
@@ -233,7 +244,7 @@ Partial Module Module1
 
                             Dim strTxt As String = file_str
 
-                            ' A failure while parsing or saving one document is swallowed, and the
+                            ' A failure while parsing or saving one document is logged, and the
                             ' loop moves on to the next subreport.
                             Try
                                 outdoc = Nothing
@@ -242,9 +253,15 @@ Partial Module Module1
                                 outdoc.XmlResolver = Nothing
 
                                 ' doc_nbr_out, doc_addr_code and the five field variables are
-                                ' declared outside the line loop, so a document lacking one of
-                                ' these elements keeps the value read from the previous saved
-                                ' document.
+                                ' declared outside the line loop, so they are cleared before each
+                                ' document is read.
+                                doc_nbr_out = Nothing
+                                doc_addr_code = Nothing
+                                doc_field1 = Nothing
+                                doc_field2 = Nothing
+                                doc_field3 = Nothing
+                                doc_field4 = Nothing
+                                doc_field5 = Nothing
                                 While outdoc.Read()
                                     If outdoc.Name.ToString = "doc_nbr" Then
                                         outdoc.Read()
@@ -311,17 +328,25 @@ Partial Module Module1
                                 Records = RecordSet.ExecuteNonQuery()
 
                             Catch ex As Exception
-
+                                If GenerateLog Then
+                                    FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
+                                    PrintLine(12, "DB_Documents 3")
+                                    PrintLine(12, Now)
+                                    PrintLine(12, ex.Message)
+                                    FileClose(12)
+                                End If
                             End Try
 
                         End If
                     End If
 
                 Loop Until EOF(3)
-                ' Reached only when the loop ends normally; an error from opening or reading jumps
-                ' to the outer handler, which logs under the label "DB_Documents 2".
+                Finally
+                ' Runs once file 3 is open, whether or not the loop ends normally; an error still
+                ' goes on to the outer handler, which logs under the label "DB_Documents 2".
                 FileClose(3)
                 RecordSet.Connection.Close()
+                End Try
             End If
         Catch ex As Exception
             If GenerateLog Then
@@ -406,7 +431,7 @@ Partial Module Module1
             outdoc.XmlResolver = Nothing
 
             ' The connection opens only after the reader is built; any failure from here to the
-            ' last insert is dropped silently, and Finally closes the connection either way.
+            ' last insert is logged, and Finally closes the connection either way.
             RecordSet.Connection.Open()
             While outdoc.Read()
 
@@ -466,7 +491,13 @@ Partial Module Module1
             SetDocParameters(RecordSet, CStr(Now), save_doc, doc_nbr_out, doc_addr_code, doc, doc_field1, doc_field2, doc_field3, doc_field4, doc_field5)
             records = RecordSet.ExecuteNonQuery()
         Catch ex As Exception
-
+            If GenerateLog Then
+                FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
+                PrintLine(12, "DB_Doc_Record")
+                PrintLine(12, Now)
+                PrintLine(12, ex.Message)
+                FileClose(12)
+            End If
         Finally
             RecordSet.Connection.Close()
         End Try
@@ -541,7 +572,11 @@ Partial Module Module1
             ' command's own connection, not on cnadoTest.
             cnadoTest.Open()
             rsADOtest.Connection.Open()
-            records = rsADOtest.ExecuteNonQuery()
+            Try
+                records = rsADOtest.ExecuteNonQuery()
+            Finally
+                rsADOtest.Connection.Close()
+            End Try
             cnadoTest.Close()
 
         Catch ex As Exception
