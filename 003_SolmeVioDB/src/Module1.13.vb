@@ -177,7 +177,7 @@ Partial Module Module1
                 ' label stay Nothing.
                 If heading_where And InStr(tmp_str, "_Lbl") <> 0 Then
                     count = count + 1
-                    If count = 2 Then
+                    If count = 2 And InStr(tmp_str, "</") > 0 Then
                         ' Takes the text before the first closing tag, then keeps only what
                         ' follows the last >: the line <a_Lbl>Total</a_Lbl> yields Total.
                         Field1 = Mid(tmp_str, 1, InStr(tmp_str, "</") - 1)
@@ -185,25 +185,25 @@ Partial Module Module1
                             Field1 = Mid(Field1, InStrRev(Field1, ">") + 1)
                         End If
                     End If
-                    If count = 3 Then
+                    If count = 3 And InStr(tmp_str, "</") > 0 Then
                         Field2 = Mid(tmp_str, 1, InStr(tmp_str, "</") - 1)
                         If Len(Mid(Field2, InStrRev(Field2, ">"))) > 1 Then
                             Field2 = Mid(Field2, InStrRev(Field2, ">") + 1)
                         End If
                     End If
-                    If count = 4 Then
+                    If count = 4 And InStr(tmp_str, "</") > 0 Then
                         Field3 = Mid(tmp_str, 1, InStr(tmp_str, "</") - 1)
                         If Len(Mid(Field3, InStrRev(Field3, ">"))) > 1 Then
                             Field3 = Mid(Field3, InStrRev(Field3, ">") + 1)
                         End If
                     End If
-                    If count = 5 Then
+                    If count = 5 And InStr(tmp_str, "</") > 0 Then
                         Field4 = Mid(tmp_str, 1, InStr(tmp_str, "</") - 1)
                         If Len(Mid(Field4, InStrRev(Field4, ">"))) > 1 Then
                             Field4 = Mid(Field4, InStrRev(Field4, ">") + 1)
                         End If
                     End If
-                    If count = 6 Then
+                    If count = 6 And InStr(tmp_str, "</") > 0 Then
                         Field5 = Mid(tmp_str, 1, InStr(tmp_str, "</") - 1)
                         If Len(Mid(Field5, InStrRev(Field5, ">"))) > 1 Then
                             Field5 = Mid(Field5, InStrRev(Field5, ">") + 1)
@@ -225,16 +225,21 @@ Partial Module Module1
             Next
             recs = cm.ExecuteNonQuery()
 
-            strDelete = "INSERT INTO " & tablename & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[file_load],[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
-            cm.CommandText = strDelete
-            cm.Parameters.Clear()
-            For Each par_value As String In New String() {CStr(Now()), short_file_name, c_doc_nbr, addr_code, fline_data, Field1, Field2, Field3, Field4, Field5}
-                cm.Parameters.Add(New OleDbParameter("?", par_value & ""))
-            Next
-            recs = cm.ExecuteNonQuery()
+            If recs = 0 Then
+                strDelete = "INSERT INTO " & tablename & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[file_load],[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
+                cm.CommandText = strDelete
+                cm.Parameters.Clear()
+                For Each par_value As String In New String() {CStr(Now()), short_file_name, c_doc_nbr, addr_code, fline_data, Field1, Field2, Field3, Field4, Field5}
+                    cm.Parameters.Add(New OleDbParameter("?", par_value & ""))
+                Next
+                recs = cm.ExecuteNonQuery()
+            End If
 
 
         Catch ex As Exception
+        Finally
+            FileClose(3)
+            cm.Connection.Close()
         End Try
 
     End Sub
@@ -387,6 +392,10 @@ Partial Module Module1
                 FileCopy(filex2, filex1)
                 Kill(filex2)
             Catch ex As Exception
+            Finally
+                FileClose(5)
+                FileClose(6)
+                If File.Exists(filex2) Then File.Delete(filex2)
             End Try
         End If   ' end add blank lines
     End Sub
