@@ -89,7 +89,7 @@ Partial Module Module1
 
                         outDtXML = outDtXML & Space(15)
                         outDtXML = outDtXML & "<" & hTable.Columns(iCount).ColumnName.ToString() & ">"
-                        outDtXML = outDtXML & hRow(iCount)
+                        outDtXML = outDtXML & System.Security.SecurityElement.Escape(Convert.ToString(hRow(iCount)))
                         outDtXML = outDtXML & "</" & hTable.Columns(iCount).ColumnName.ToString() & ">"
                         outDtXML = outDtXML & Chr(13) & Chr(10)
 
@@ -107,9 +107,9 @@ Partial Module Module1
                         If dTable.Columns.Count > 1 Then
                             outDtXML = outDtXML & "          <detail_labels>" & Chr(13) & Chr(10)
 
-                            ' The label loop starts at 0, so its block covers every detail column
-                            ' including the key column.
-                            For iCount = 0 To dTable.Columns.Count - 1
+                            ' The label loop starts at 1, so its block covers every detail column
+                            ' except the key column.
+                            For iCount = 1 To dTable.Columns.Count - 1
 
 
                                 outDtXML = outDtXML & Space(15)
@@ -139,7 +139,7 @@ Partial Module Module1
 
                                 outDtXML = outDtXML & Space(15)
                                 outDtXML = outDtXML & "<" & dTable.Columns(iCount).ColumnName.ToString() & ">"
-                                outDtXML = outDtXML & dRow(iCount)
+                                outDtXML = outDtXML & System.Security.SecurityElement.Escape(Convert.ToString(dRow(iCount)))
                                 outDtXML = outDtXML & "</" & dTable.Columns(iCount).ColumnName.ToString() & ">"
                                 outDtXML = outDtXML & Chr(13) & Chr(10)
                             Next
@@ -166,7 +166,7 @@ Partial Module Module1
 
                                 outDtXML = outDtXML & Space(15)
                                 outDtXML = outDtXML & "<" & fTable.Columns(iCount).ColumnName.ToString() & ">"
-                                outDtXML = outDtXML & fRow(iCount)
+                                outDtXML = outDtXML & System.Security.SecurityElement.Escape(Convert.ToString(fRow(iCount)))
                                 outDtXML = outDtXML & "</" & fTable.Columns(iCount).ColumnName.ToString() & ">"
                                 outDtXML = outDtXML & Chr(13) & Chr(10)
                             Next
