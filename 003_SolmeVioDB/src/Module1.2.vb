@@ -46,9 +46,6 @@ Partial Module Module1
             If NewLogPref = "yes" Then
                 GenerateLog = True
             End If
-            If GetFSISetting("CSV_Separator") = "yes" Then
-                GenerateLog = True
-            End If
             ' ValidCopy is read after Expire_Date and FSI_Version have run. When it is False,
             ' the run stops before the temp log, the input copy or the running marker exist,
             ' so no cleanup is needed.
@@ -186,8 +183,8 @@ Partial Module Module1
                     ' the whole string is kept.
                     RepFileName = Mid(InFile, InStrRev(InFile, "\") + 1)
                     ' The Running_ marker file keeps two runs from converting reports with the
-                    ' same file name at the same time. It is deleted unconditionally near the
-                    ' end of Main.
+                    ' same file name at the same time. It is deleted near the end of Main
+                    ' unless another run holds it.
                     FileRunningName = RootDirectory & "\InputFiles\Running_" & RepFileName
                     fixx = New FileInfo(FileRunningName)
                     RunningExist = False
@@ -1058,12 +1055,11 @@ Partial Module Module1
         End Try
 
         Try
-            ' The marker name is rebuilt from InFile. This runs whether or not this run
-            ' created the marker.
+            ' The marker name is rebuilt from InFile. A marker held by another run is kept.
             RepFileName = Mid(InFile, InStrRev(InFile, "\") + 1)
             FileRunningName = RootDirectory & "\InputFiles\Running_" & RepFileName
             Dim findx As New FileInfo(FileRunningName)
-            If findx.Exists Then
+            If findx.Exists And Not RunningExist Then
                 Kill(FileRunningName)
             End If
         Catch ex As Exception
