@@ -38,6 +38,8 @@ Partial Module Module1
             Kill(o)
 
         Catch ex As Exception
+            FileClose(5)
+            FileClose(6)
             ' Failures are logged only when GenerateLog is set.
             If GenerateLog = True Then
                 FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
