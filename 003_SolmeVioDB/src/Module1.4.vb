@@ -15,6 +15,7 @@ Partial Module Module1
         ' neither is ever positive.
         Dim iStartDetail, iMaxColUnit, iMaxRefUnit As Short
         Dim J, iLastLine As Short
+        Dim iDrain As Short
         ' MaxUnitsInColumn keeps the largest header offset; together with iStartDetail it gives
         ' the vertical span that header references cover.
         Dim MaxUnitsInColumn As Short
@@ -226,6 +227,7 @@ Partial Module Module1
         EndStringLen = UBound(HeaderRefArray) + UBound(DetailColumnArray) + UBound(DetailRowRefArray) + UBound(FooterRefArray)
         ReDim DetailLabels(EndStringLen)
 
+        Try
         'Open the FilesLocation\PrintHold.TXT file - contained prepared data
         FileOpen(3, filex, OpenMode.Input)
         'Open Output XML file
@@ -286,7 +288,12 @@ Partial Module Module1
         ReDim Pro(2, iLastLine)
 
         Do
-            Line = LineInput(3)
+            If FileSystem.EOF(3) Then
+                Line = ""
+                iDrain = iDrain + 1
+            Else
+                Line = LineInput(3)
+            End If
             ' One form feed is removed from each end. The 150 padding spaces let Mid read columns
             ' past the printed text and get spaces.
             If Right(Line, 1) = vbFormFeed Then Line = Mid(Line, 1, Len(Line) - 1)
@@ -356,6 +363,10 @@ Partial Module Module1
                 End If
                 If Len(Trim$(Line)) = 0 Then Pro(1, iLastLine) = "Blank Row"
                 Pro(2, iLastLine) = Line
+                If iDrain > 0 Then
+                    Pro(1, iLastLine) = ""
+                    Pro(2, iLastLine) = ""
+                End If
                 ' With no heading references, the first detail row opens a single subreport that
                 ' has labels only.
                 If UBound(HeaderRefArray) = 0 And FirstLap = True Then LineBlankAfter = True
@@ -568,7 +579,7 @@ Partial Module Module1
                 Next
             End If
             'Task completed: let's get outta here!
-        Loop Until FileSystem.EOF(3) Or iLastLine = 30
+        Loop Until iDrain >= iLastLine - SkipPivot
         ' Only the last open subreport is left to close; earlier ones were closed when the next
         ' one opened.
         If EndDetailPage = True Then
@@ -582,6 +593,11 @@ Partial Module Module1
         'Close Input and Output XML files
         FileClose(3)
         FileClose(5)
+        Catch
+            FileClose(3)
+            FileClose(5)
+            Throw
+        End Try
 
         ' The temporary file is deleted only after a successful copy. If the copy fails, it stays
         ' in place and, when GenerateLog is set, the routine name, time and message are appended
