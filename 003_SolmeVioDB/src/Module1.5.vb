@@ -59,8 +59,8 @@ Partial Module Module1
 
             PrintLine(15, "<!ELEMENT report (subreport+)>")
             ' Writes the subreport content model; with heading, detail and footer it reads
-            ' (heading?,detail_labels?,detail_values+,footer?), and footer? is written only inside
-            ' the detail branch.
+            ' (heading?,detail_labels?,detail_values+,footer?), and footer? is always written
+            ' last.
             Print(15, Space(3) & "<!ELEMENT subreport (")
             If HasHeading Then
                 If HasDetail Or HasFooter Then
@@ -76,6 +76,8 @@ Partial Module Module1
                     Print(15, "detail_labels?,detail_values+")
                 End If
 
+            ElseIf HasFooter Then
+                Print(15, "footer?")
             End If
             PrintLine(15, ")>")
 
