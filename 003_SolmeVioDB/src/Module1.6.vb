@@ -124,7 +124,7 @@ Partial Module Module1                                      'Last update: 8/14/2
                 ' LOP means detail rows are recognised by DetailPivot cell patterns. ListOfValues
                 ' is reset here so the per-line test can tell whether a list was built.
                 LOP = True
-                ReDim ListOfValues(0)                   'Defined in FS_Import_SubsA
+                If UBound(PD_Arr) = 1 Then ReDim ListOfValues(0) 'Defined in FS_Import_SubsA
                 ' The UBound(PD_Arr) = 1 test restricts the list build to the first DetailPivot
                 ' selection that has a ListName.
                 If ST(i).ListName <> "" And UBound(PD_Arr) = 1 Then
@@ -640,11 +640,12 @@ Partial Module Module1                                      'Last update: 8/14/2
                             'Totals *line* addition sections
                             TD_Arr(i) = Mid(Pro(2, PlusI + FP_Arr(i).RefRows), FP_Arr(i).SelCol, FP_Arr(i).SelLen)
                             ParseCellTx = Trim(TD_Arr(i))
-                            If InStr(1, TD_Arr(i), ",", vbBinaryCompare) > 0 Then
+                            If WriteLeadingZeroes = "yes" Then
                                 If (Not IsDate(ParseCellTx)) And IsNumeric(ParseCellTx) _
                                And Left(ParseCellTx, 1) = "0" _
                                And Not Mid(ParseCellTx, 2, 1) = "," _
                                And Not Mid(ParseCellTx, 2, 1) = "." _
+                               And Not Trim(ParseCellTx) = "0" _
                                And WriteLeadingZeroes = "yes" Then
                                     ParseCellTx = Chr(39) & ParseCellTx
                                 End If
@@ -657,6 +658,8 @@ Partial Module Module1                                      'Last update: 8/14/2
                             Else
                                 Fline = Fline & ParseCellTx & ","
                             End If
+                        Else
+                            Fline = Fline & ","
                         End If
                     Next i
                     'Write msg values to CSV file.***
@@ -729,14 +732,14 @@ Partial Module Module1                                      'Last update: 8/14/2
                     Pro(2, i - 1) = Pro(2, i)      'Input lines into Pro array and push array
                 Next i                              'down as each new input line read in.***
             End If                              'End of If for skipping line when
-        Loop Until EOF(3) Or PF_Sel_Len = 30               'selected by *DS command in SR file.
+        Loop Until EOF(3)               'selected by *DS command in SR file.
 
         ' Both the report and the working CSV close here, before the working CSV is reopened as
         ' input below.
         FileClose(3)                      'Close input temp CSV output file.
         FileClose(4)                      'Close output file; write output
 
-        TmpFile = RootDirectory & "\InputFiles\tmp & & RndVal"
+        TmpFile = RootDirectory & "\InputFiles\tmp" & RndVal
 
         Dim temp As String
         FileOpen(6, TmpFile, OpenMode.Output)
