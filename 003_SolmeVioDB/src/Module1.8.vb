@@ -109,6 +109,7 @@ Partial Module Module1
 			End If
 
 			Crystal_Folder = GetFSISetting("Crystal_Folder")
+			DataSetType_File = RootDirectory & "\DataType\DatasetType\DataSet_" & Fields_Types
 			If Crystal_Folder <> "" Then
 				' The type file is named "DataSet_" followed by that suffix and is looked for
 				' first under the Crystal_Folder setting.
@@ -526,10 +527,8 @@ Partial Module Module1
 						If Xml_Read.Name = "footer" Then
 							Dim X As Integer
 							Cycle = "none"
-							' Here the date test sits inside the numeric branch, which a date
-							' never enters. So a footer column never becomes "Date" from its
-							' values; it stays "" and later turns into "String" unless the type
-							' file says otherwise.
+							' Applies the same rules as the heading loop to the values of one
+							' footer instance.
 							For X = 1 To UBound(Footer_Label) Step 1
 
 								If Not IsNumeric(Source_Type_F(X)) And Not IsDate(Source_Type_F(X)) Then
@@ -574,6 +573,7 @@ Partial Module Module1
 											Footer_Type(X) = "String"
 										End If
 									End If
+								End If
 									If InStr(Source_Type_F(X), "/") <> 0 Then
 										If IsDate(Source_Type_F(X)) Then
 											If Footer_Type(X) = "" Then
@@ -585,7 +585,6 @@ Partial Module Module1
 											End If
 										End If
 									End If
-								End If
 								' Repeats the first test after the others, so text that is neither
 								' numeric nor a date ends as "String".
 								If Not IsNumeric(Source_Type_F(X)) And Not IsDate(Source_Type_F(X)) Then
@@ -960,10 +959,10 @@ Partial Module Module1
 				Loop Until EOF(3)
 				FileClose(3)
 
-				' Replace acts on every occurrence of "standalone" in the text. The declaration
+				' Replace acts only on the first occurrence of "standalone" in the text. The declaration
 				' written by WriteXml contains that word, so a setting of "UTF-8" puts
 				' encoding="UTF-8" just before it. Only the attribute text changes here.
-				FileContents = Replace(FileContents, "standalone", "encoding=""" + GetFSISetting("Encoding") + """ standalone")
+				FileContents = Replace(FileContents, "standalone", "encoding=""" + GetFSISetting("Encoding") + """ standalone", 1, 1)
 
 				FileOpen(4, DataSetOutput_Fin, OpenMode.Output)
 				' PrintLine adds its own line end after content that already ends with CR LF.
