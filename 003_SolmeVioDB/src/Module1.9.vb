@@ -147,6 +147,7 @@ Partial Module Module1
         'CSVFileOutput - the working file - initially held in the inputfiles directory
         'CSVFileOutput_FIN - the final output file - held in FSOutputdirectory
         FileOpen(3, filex, OpenMode.Input, OpenAccess.Default, OpenShare.Default)
+        Try
         ' The working file name carries RndVal and sits under InputFiles until the copy at the
         ' end.
         CSVFileOutput = RootDirectory & "\InputFiles\" & CleanFileName("Delimited_" & STV(1).selLabel) & RndVal & ".csv"
@@ -192,12 +193,12 @@ Partial Module Module1
                              LeadZ = "yes" Then
                         DLbla(CNTRX) = "'" & DLbla(CNTRX)
                     End If
-                    ' Embedded quotes are doubled first, and only a value that contains a comma is
-                    ' then wrapped in quotes.
+                    ' Embedded quotes are doubled first, and a value that contains a comma or a
+                    ' quote is then wrapped in quotes.
                     If InStr(1, DLbla(CNTRX), Chr(34)) > 0 Then
                         DLbla(CNTRX) = Replace(DLbla(CNTRX), Chr(34), Chr(34) & Chr(34))
                     End If
-                    If InStr(1, DLbla(CNTRX), ",") > 0 Then
+                    If InStr(1, DLbla(CNTRX), ",") > 0 Or InStr(1, DLbla(CNTRX), Chr(34)) > 0 Then
                         DLbla(CNTRX) = Chr(34) & DLbla(CNTRX) & Chr(34)
                     End If
                 Next
@@ -208,8 +209,10 @@ Partial Module Module1
                 PrintLine(4, DCSV)
             End If
         Loop Until EOF(3) = True
+        Finally
         FileClose(4)
         FileClose(3)
+        End Try
 
         ' Copy and delete new (final) output file
         Try
@@ -282,6 +285,7 @@ Partial Module Module1
         DataSetOutput_Fin = FSOutput & "\DataSet_" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & FileExtend & ".xml"
 
         FileOpen(5, XMLFileOutput, OpenMode.Output, OpenAccess.Default, OpenShare.Default)
+        Try
 
         PrintLine(5, "<?xml version=" & Chr(34) & "1.0" & Chr(34) & "?>")
         ' "XMLDTD" adds a DOCTYPE line and "XMLXSL" adds a stylesheet reference under .\XSLT; any
@@ -344,8 +348,10 @@ Partial Module Module1
 
         PrintLine(5, Space(5) & "</subreport>")
         PrintLine(5, "</report>")
+        Finally
         FileClose(3)
         FileClose(5)
+        End Try
 
         Try
             ' As in CreateCSV, a failed copy leaves the working XML file in place and is logged
