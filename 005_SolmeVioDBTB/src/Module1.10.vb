@@ -134,6 +134,8 @@ Partial Module Module1
                 FileClose(12)
             End If
         Finally
+            FileClose(5)
+            FileClose(3)
             conn.Close()
             ds.Clear()
         End Try
