@@ -90,7 +90,9 @@ Partial Module Module1
             For Each TR In Table.Rows
                 If TR.Item(0) = SettingsSet Then 'Search result in the table satisfering the condition
                     FileOpen(1, File_In, OpenMode.Input)
+                    Try
                     FileOpen(2, File_Out, OpenMode.Output)
+                    Try
                     While EOF(1) = False
                         T1 = LineInput(1)
                         ' Padding with 300 spaces keeps the fixed-position Mid reads on short
@@ -114,8 +116,12 @@ Partial Module Module1
                         End If
                         PrintLine(2, T1)
                     End While
+                    Finally
                     FileClose(2)
+                    End Try
+                    Finally
                     FileClose(1)
+                    End Try
                     ' Copying back and deleting the temporary file leaves File_In holding the
                     ' result.
                     FileCopy(File_Out, File_In)
