@@ -222,8 +222,8 @@ Partial Module Module1
                     Console.WriteLine("Output Folder: " & CmdArgs(3))
                     Log_output_folder = CmdArgs(3).ToString()
                     FSOutput = CmdArgs(3)
-                    If Mid(FSOutput, 1, Len(FSOutput)) = "\" Then
-                        FSOutput = Mid(FSOutput, 1, Len(FSOutput - 1))
+                    If Mid(FSOutput, Len(FSOutput)) = "\" Then
+                        FSOutput = Mid(FSOutput, 1, Len(FSOutput) - 1)
                     End If
 
 
@@ -301,16 +301,6 @@ Partial Module Module1
                             WindowDirectory = Mid(CmdArgs(9).ToString(), 1, Len(CmdArgs(9).ToString()) - 1)
                         Else
                             WindowDirectory = CmdArgs(9).ToString()
-                        End If
-
-                        ' For MoveInput, the report is copied into the archive folder and the
-                        ' original is deleted right away, before conversion, which reads only the
-                        ' temp copy. The move is skipped while another run holds the Running_
-                        ' marker, and nothing moves if the folder is missing.
-                        If Movefile = "MoveInput" And Not Flag_error Then
-                            File_Name = Mid(Input_filex, InStrRev(Input_filex, "\") + 1)
-                            FileCopy(Input_filex, WindowDirectory & "\" & File_Name)
-                            Kill(Input_filex)
                         End If
 
                     End If
@@ -396,10 +386,11 @@ Partial Module Module1
         End Try
 
         Try
-            ' When the report was moved to the archive earlier, the append-open above has created
-            ' an empty file at the old path, and this delete removes it. It runs whenever
-            ' MoveInput was requested and the checks passed.
-            If VarInit And Movefile = "MoveInput" Then
+            ' MoveInput archives the report here, once the checks above have passed. It runs only
+            ' when an existing archive folder was given.
+            If VarInit And Movefile = "MoveInput" And WindowDirectory > "" Then
+                File_Name = Mid(Input_filex, InStrRev(Input_filex, "\") + 1)
+                FileCopy(Input_filex, WindowDirectory & "\" & File_Name)
                 Kill(Input_filex)
             End If
 
@@ -1101,13 +1092,13 @@ Partial Module Module1
         Finally
 
         End Try
-        ' The Running_ marker for this report name is removed whatever the outcome, so the next
-        ' run for that name is not held back by it.
+        ' The Running_ marker for this report name is removed whatever the outcome, unless it
+        ' belongs to another active run, so the next run for that name is not held back by it.
         Try
             File_Name = Mid(Input_filex, InStrRev(Input_filex, "\") + 1)
             File_RunningName = RootDirectory & "\InputFiles\Running_" & File_Name
             Dim file_Windows As New System.IO.FileInfo(File_RunningName)
-            If file_Windows.Exists Then
+            If file_Windows.Exists And Not Flag_error Then
                 Kill(File_RunningName)
 
             End If
