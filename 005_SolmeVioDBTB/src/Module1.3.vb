@@ -6,10 +6,10 @@ Partial Module Module1
     ''' blank lines, then copies it back over the original.
     ''' </summary>
     Public Sub ReadUnix(ByRef filex1 As String)
+        Dim NTempFile As String = ""
         Try
             Dim len As Integer
             Dim line1 As String
-            Dim NTempFile As String
             NTempFile = RootDirectory & "\InputFiles\tmp" & CStr(RndVal)
             ' File numbers 5 and 6 are fixed, and ExtendFile also uses 5, so these routines must
             ' not run at the same time.
@@ -30,6 +30,11 @@ Partial Module Module1
             FileCopy(NTempFile, filex1)
             Kill(NTempFile)
         Catch ex As Exception
+            FileClose(5)
+            FileClose(6)
+            If System.IO.File.Exists(NTempFile) Then
+                System.IO.File.Delete(NTempFile)
+            End If
             If GenerateLog = True Then
                 ' Append mode creates the log file if it does not exist.
                 FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
@@ -37,6 +42,7 @@ Partial Module Module1
                 PrintLine(12, ex.Message)
                 FileClose(12)
             End If
+            Throw
         End Try
 
     End Sub
