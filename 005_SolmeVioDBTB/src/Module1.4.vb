@@ -284,8 +284,10 @@ Partial Module Module1
         ' Channel 3 is the printout being read and channel 5 the XML being written; both stay open
         ' for the whole analysis loop.
         FileOpen(5, XMLFileOutput, OpenMode.Output)
+        Try
 
         Dim LastHeadRowNum, DetailStartRow As Short
+        Dim DrainRows As Short = 0
         Dim DatasetDetailNbrRow, ListofRowsIsBlank, DetailOK As Boolean
 
         DatasetDetailNbrRow = False
@@ -350,7 +352,12 @@ Partial Module Module1
 
         'ANALYSE
         Do
-            LineRead = LineInput(3)
+            If EOF(3) Then
+                LineRead = ""
+                DrainRows = DrainRows + 1
+            Else
+                LineRead = LineInput(3)
+            End If
             ' A leading form feed would shift every column by one, so form feeds at either end are
             ' removed. The 150 trailing spaces make Mid return spaces for short lines: a
             ' 40-character line read at column 60 for 10 characters yields 10 spaces.
@@ -632,12 +639,13 @@ Partial Module Module1
 
                 'FOOTER VALUES
                 If Pro(1, DetailStartRow) = "FooterPivot" And UBound(FootRef) >= 1 Then
-                    ' Mirrors the header logic, but FooterValues(j) is not reset, so a field
-                    ' rejected on this footer keeps the previous footer's value.
+                    ' Mirrors the header logic; FooterValues(j) is reset first, so a rejected
+                    ' field is written empty.
                     NoFh = NoFh + 1
                     TempArrayVr = ""
 
                     For j = 1 To UBound(FootRef)
+                        FooterValues(j) = ""
                         HeaderRowRefOK = True
 
                         If FootRef(j).RefRows > 0 Then
@@ -684,7 +692,7 @@ Partial Module Module1
 
             End If
 
-        Loop Until EOF(3) Or LastHeadRowNum = 30
+        Loop Until DrainRows >= LastHeadRowNum - DetailStartRow
 
         ' Closes whichever subreport is still open, from either path.
         If SubReportOpened Then
@@ -693,11 +701,13 @@ Partial Module Module1
 
         PrintLine(5, "</report>")
 
+        Finally
         'CLOSE FILE
         FileClose(3)
 
         ' Both files are closed before copying, so the copy sees the complete XML.
         FileClose(5)
+        End Try
 
         Try
             ' The temporary file is deleted only after a successful copy. If the copy fails it
