@@ -59,6 +59,8 @@ Partial Module Module1
                 Else
                     Print(15, "detail_labels?,detail_values+")
                 End If
+            ElseIf FooterExist = True Then
+                Print(15, "footer?")
             End If
             PrintLine(15, ")>")
 
