@@ -145,6 +145,9 @@ Partial Module Module1
                 If ST(I).RefRows > Axe1ValuesRow Then
                     Axe1ValuesRow = ST(I).RefRows
                 End If
+                If ST(I).RefRows < ValTo Then
+                    ValTo = ST(I).RefRows
+                End If
                 ReDim Preserve RB(UBound(RB) + 1)
                 RB(UBound(RB)) = ST(I)
             End If
@@ -251,6 +254,7 @@ Partial Module Module1
 
         ReDim Col_Labels(LastCol)
 
+        Try
         ' Channel 3 stays open on the report until the read loop ends.
         FileOpen(3, filex, OpenMode.Input)
 
@@ -637,10 +641,8 @@ Partial Module Module1
                             FooterArray(Cnt005) = Mid(Pro(2, StartCol + FooterRows(Cnt005).RefRows), FooterRows(Cnt005).SelCol, FooterRows(Cnt005).SelLen)
                             CVar = Trim(FooterArray(Cnt005))
 
-                            If InStr(1, FooterArray(Cnt005), ",") > 0 Then
-                                If Not IsDate(CVar) And IsNumeric(CVar) And Left(CVar, 1) = "0" And Not Mid(CVar, 2, 1) = "," And Not Mid(CVar, 2, 1) = "." And LeadZeroablk = "yes" Then
-                                    CVar = "'" & CVar
-                                End If
+                            If Not IsDate(CVar) And IsNumeric(CVar) And Left(CVar, 1) = "0" And Not Mid(CVar, 2, 1) = "," And Not Mid(CVar, 2, 1) = "." And Not Trim(CVar) = "0" And LeadZeroablk = "yes" Then
+                                CVar = "'" & CVar
                             End If
 
                             'Handle " like a regular text character
@@ -653,6 +655,8 @@ Partial Module Module1
                             Else
                                 StOfRB = StOfRB & CVar & ","
                             End If
+                        Else
+                            StOfRB = StOfRB & ","
                         End If
                     Next
                 End If
@@ -734,14 +738,16 @@ Partial Module Module1
                     Pro(2, C1 - 1) = Pro(2, C1)
                 Next
             End If
-        Loop Until EOF(3) Or MaxVar = 30
+        Loop Until EOF(3)
+        Finally
         FileClose(3)        'Reports File
         FileClose(4)        'CSV File
+        End Try
 
         '********************
         ' SECTION   Copy to Excel file
         '********************
-        APVX = RootDirectory & "\InputFiles\tmp & & RndVal" 'need this to kill and copy otherwise you get file not found error at resave stage
+        APVX = RootDirectory & "\InputFiles\tmp" & RndVal 'need this to kill and copy otherwise you get file not found error at resave stage
 
         ' Rewrites the working CSV line by line into the temporary file APVX with the last
         ' trailing comma of each line removed. The result is then copied back over the working
