@@ -6,7 +6,7 @@ Partial Module Module1
 
     ''' <summary>
     ''' A quoted field comes back without its quotes and the cut skips the closing quote and
-    ''' following comma. An unquoted field must be followed by a comma. For MStr = "ab",12, the
+    ''' following comma. An unquoted field ends at the next comma or at the end of the text. For MStr = "ab",12, the
     ''' calls return ab, then 12, leaving MStr empty.
     ''' </summary>
     Function NextVal() As String
@@ -17,6 +17,7 @@ Partial Module Module1
                 MStr = Mid(MStr, InStr(MStr, Chr(34)) + 2)
             End If
         Else
+            If InStr(MStr, ",") = 0 Then MStr = MStr & ","
             NextVal = Mid(MStr, 1, InStr(MStr, ",") - 1)
             If Len(MStr) >= 1 Then
                 MStr = Mid(MStr, InStr(MStr, ",") + 1)
