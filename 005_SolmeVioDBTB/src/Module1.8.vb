@@ -292,9 +292,9 @@ Partial Module Module1
                                     TempDataType = "Double"
                                     ' CLng rounds, so "12.5" gives 12 against 12.5 and stays
                                     ' Double, while "12" passes every test and becomes Integer. A
-                                    ' value too large for a Long makes CLng throw, which ends the
-                                    ' whole run in the Catch.
-                                    If CLng(HeadersFieldValue(i)) = CDbl(HeadersFieldValue(i)) Then
+                                    ' value too large for a Long is not passed to CLng and makes
+                                    ' the column String below, so a long number keeps its digits.
+                                    If Abs(CDbl(HeadersFieldValue(i))) < Long.MaxValue AndAlso CLng(HeadersFieldValue(i)) = CDbl(HeadersFieldValue(i)) Then
                                         ' A separator keeps Double even for a whole value, e.g.
                                         ' "12.0" or "12,000" under a culture where "," groups
                                         ' digits.
@@ -315,6 +315,7 @@ Partial Module Module1
                                             HeadersDataType(i) = "String"
                                         End If
                                     End If
+                                    If Abs(CDbl(HeadersFieldValue(i))) >= Long.MaxValue Then HeadersDataType(i) = "String"
 
                                     ' A leading zero not followed by a separator forces String, so
                                     ' "007" or "0123" keeps its zeros as text; "0.5" and the
@@ -366,7 +367,7 @@ Partial Module Module1
                                 If IsNumeric(DetailsFieldValue(i)) = True Then
 
                                     TempDataType = "Double"
-                                    If CLng(DetailsFieldValue(i)) = CDbl(DetailsFieldValue(i)) Then
+                                    If Abs(CDbl(DetailsFieldValue(i))) < Long.MaxValue AndAlso CLng(DetailsFieldValue(i)) = CDbl(DetailsFieldValue(i)) Then
                                         If InStr(DetailsFieldValue(i), ",") = 0 Then
                                             If InStr(DetailsFieldValue(i), ".") = 0 Then
                                                 TempDataType = "Integer"
@@ -381,6 +382,7 @@ Partial Module Module1
                                             DetailsDataType(i) = "String"
                                         End If
                                     End If
+                                    If Abs(CDbl(DetailsFieldValue(i))) >= Long.MaxValue Then DetailsDataType(i) = "String"
 
                                     If Len(Trim(DetailsFieldValue(i))) >= 2 Then
                                         If (Mid(Trim(DetailsFieldValue(i)), 1, 1) = "0") And _
@@ -421,7 +423,7 @@ Partial Module Module1
                                 If IsNumeric(FootersFieldValue(i)) = True Then
 
                                     TempDataType = "Double"
-                                    If CLng(FootersFieldValue(i)) = CDbl(FootersFieldValue(i)) Then
+                                    If Abs(CDbl(FootersFieldValue(i))) < Long.MaxValue AndAlso CLng(FootersFieldValue(i)) = CDbl(FootersFieldValue(i)) Then
                                         If InStr(FootersFieldValue(i), ",") = 0 Then
                                             If InStr(FootersFieldValue(i), ".") = 0 Then
                                                 TempDataType = "Integer"
@@ -436,6 +438,7 @@ Partial Module Module1
                                             FootersDataType(i) = "String"
                                         End If
                                     End If
+                                    If Abs(CDbl(FootersFieldValue(i))) >= Long.MaxValue Then FootersDataType(i) = "String"
 
                                     If Len(Trim(FootersFieldValue(i))) >= 2 Then
                                         If (Mid(Trim(FootersFieldValue(i)), 1, 1) = "0") And _
@@ -628,11 +631,11 @@ Partial Module Module1
                             dRowHeader = headerTable.NewRow
                             dRowHeader("Header_ID") = TRec_ctr
                             For i = 1 To UBound(HeadersFieldValue)
-                                ' Values are assigned as strings, and the DataRow converts each
-                                ' one to the column's inferred type; a value the type rejects
-                                ' throws and ends the run in the Catch, before anything is
-                                ' written.
-                                dRowHeader(HeadersArrayLabel(i)) = HeadersFieldValue(i)
+                                ' Numeric values are converted to the column's numeric type
+                                ' first, and the DataRow converts the rest to the inferred type;
+                                ' a value the type rejects throws and ends the run in the Catch,
+                                ' before anything is written.
+                                dRowHeader(HeadersArrayLabel(i)) = ToColumnValue(headerTable.Columns(HeadersArrayLabel(i)), HeadersFieldValue(i))
                             Next
                             headerTable.Rows.Add(dRowHeader)
                         End If
@@ -644,7 +647,7 @@ Partial Module Module1
                             ' ties it to that heading.
                             dRow("Detail_ID") = TRec_ctr
                             For i = 1 To UBound(DetailsFieldValue)
-                                dRow(DetailsArrayLabel(i)) = DetailsFieldValue(i)
+                                dRow(DetailsArrayLabel(i)) = ToColumnValue(TItems.Columns(DetailsArrayLabel(i)), DetailsFieldValue(i))
                             Next
                             TItems.Rows.Add(dRow)
                         End If
@@ -654,7 +657,7 @@ Partial Module Module1
                             dRowFooter = footerTable.NewRow
                             dRowFooter("Footer_ID") = TRec_ctr
                             For i = 1 To UBound(FootersArrayLabel)
-                                dRowFooter(FootersArrayLabel(i)) = FootersFieldValue(i)
+                                dRowFooter(FootersArrayLabel(i)) = ToColumnValue(footerTable.Columns(FootersArrayLabel(i)), FootersFieldValue(i))
                             Next
                             footerTable.Rows.Add(dRowFooter)
                         End If
@@ -686,8 +689,8 @@ Partial Module Module1
 
                 ' The data set's XML declaration carries a standalone attribute, so the encoding
                 ' attribute is inserted just before it. The replacement is plain text and applies
-                ' to every occurrence of the word in the file.
-                TempStr = Replace(TempStr, "standalone", "encoding=" & """" & GetFSISetting("Encoding") & """" & " standalone")
+                ' only to the first occurrence of the word, the one in the declaration.
+                TempStr = Replace(TempStr, "standalone", "encoding=" & """" & GetFSISetting("Encoding") & """" & " standalone", 1, 1)
 
                 FileOpen(4, DataSetOutput_Fin, OpenMode.Output)
 
@@ -719,6 +722,13 @@ Partial Module Module1
 
         End Try
     End Sub
+
+    Private Function ToColumnValue(ByVal Column As DataColumn, ByVal Value As String) As Object
+        If Value Is Nothing OrElse Not IsNumeric(Value) Then Return Value
+        If Column.DataType Is GetType(System.Int64) Then Return CLng(Value)
+        If Column.DataType Is GetType(System.Double) Then Return CDbl(Value)
+        Return Value
+    End Function
 
     ''' <summary>
     ''' Splits DLinex into fields with Delim_Get_Field and stores each one in DLbl from index 1 up,
