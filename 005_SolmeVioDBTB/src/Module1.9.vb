@@ -123,6 +123,7 @@ Partial Module Module1
 		'------------------------------------------------
 		'*************************************************
 		FileOpen(3, filex, OpenMode.Input)
+		Try
 		CSVFileOutput = RootDirectory & "\InputFiles\" & CleanFileName("Delimited_" & STV(1).selLabel) & RndVal & ".csv"
 		CSVFileOutput_Fin = FSOutput & "\" & CleanFileName("Delimited_" & STV(1).selLabel) & FileExtend & ".csv"
 		FileOpen(4, CSVFileOutput, OpenMode.Output)
@@ -153,7 +154,7 @@ Partial Module Module1
 						DFields(UBound2) = "'" & DFields(UBound2)
 					End If
 					If InStr(1, DFields(UBound2), ",") > 0 Then
-						DFields(UBound2) = Chr(34) & DFields(UBound2) & Chr(34)
+						DFields(UBound2) = Chr(34) & If(STV(1).ListName = ",", DFields(UBound2), Replace(DFields(UBound2), Chr(34), Chr(34) & Chr(34))) & Chr(34)
 					End If
 				Next
 				DataLine = DFields(1)
@@ -164,8 +165,10 @@ Partial Module Module1
 				PrintLine(4, DataLine)
 			End If
 		Loop Until EOF(3) = True
+		Finally
 		FileClose(4)
 		FileClose(3)
+		End Try
 
 		Try
 			FileCopy(CSVFileOutput, CSVFileOutput_Fin)
@@ -177,6 +180,7 @@ Partial Module Module1
 				PrintLine(12, ex.Message)
 				FileClose(12)
 			End If
+			Throw
 		End Try
 	End Sub
 	Sub CreateCSV_XML()
@@ -230,6 +234,7 @@ Partial Module Module1
 		XMLFileOutput_Fin = FSOutput & "\" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & FileExtend & ".xml"
 		DataSetOutput_Fin = FSOutput & "\DataSet_" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & FileExtend & ".xml"
 		FileOpen(5, XMLFileOutput, OpenMode.Output)
+		Try
 
 		PrintLine(5, "<?xml version=" & Chr(34) & "1.0" & Chr(34) & "?>")
 		If filetype = "XMLDTD" Then
@@ -291,8 +296,10 @@ Partial Module Module1
 		Loop Until EOF(3) = True
 		PrintLine(5, Space(5) & "</subreport>")
 		PrintLine(5, "</report>")
+		Finally
 		FileClose(3)
 		FileClose(5)
+		End Try
 		Try
 			FileCopy(XMLFileOutput, XMLFileOutput_Fin)
 			Kill(XMLFileOutput)
@@ -303,6 +310,7 @@ Partial Module Module1
 				PrintLine(12, ex.Message)
 				FileClose(12)
 			End If
+			Throw
 		End Try
 	End Sub
 	Sub CreateCSV_DTD()
