@@ -371,7 +371,7 @@ Public Class frmAppendTable
             ' field.
             For Each Dat_Row_temp In DT_temp.Rows
                 Dat_Row_temp(1) = LCase(Dat_Row_temp(1))
-                If InStr("varchar,integer,decimal,date", Trim(Dat_Row_temp(1))) = 0 Then
+                If InStr(",varchar,integer,decimal,date,", "," & Trim(Dat_Row_temp(1)) & ",") = 0 Then
                     MsgBox("The type of field: " & Dat_Row_temp(0) & " must be varchar, integer, decimal, date")
                     Return
                 End If
