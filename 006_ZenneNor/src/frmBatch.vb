@@ -542,7 +542,7 @@ Public Class frmBatch
                             Print(11, """.\bin\FS_CreateBatchDB.exe"" """ & BatchLine(0) & """ ")
                             If BatchLine(11) = "True" Then
                                 Print(11, """yes"" ")
-                            ElseIf BatchLine(11) <> "" Then
+                            ElseIf BatchLine(9) <> "" Then
                                 Print(11, """"" " & """" & BatchLine(9) & """")
                             End If
                             PrintLine(11, "")
@@ -599,7 +599,7 @@ Public Class frmBatch
                             Print(12, """.\bin\FS_CreateBatchTB.exe"" """ & BatchLine(0) & """ ")
                             If BatchLine(11) = "True" Then
                                 Print(12, """yes"" ")
-                            ElseIf BatchLine(12) <> "" Then
+                            ElseIf BatchLine(9) <> "" Then
                                 Print(12, """"" " & """" & BatchLine(9) & """")
                             End If
                             PrintLine(12, "")
@@ -673,7 +673,7 @@ Public Class frmBatch
                             End If
                             If BatchLine(11) = "True" Then
                                 Print(7, """yes"" ")
-                            ElseIf BatchLine(12) <> "" Then
+                            ElseIf BatchLine(9) <> "" Then
                                 Print(7, """"" " & """" & BatchLine(9) & """")
                             End If
                             PrintLine(7, "")
@@ -722,6 +722,7 @@ Public Class frmBatch
             FileClose(15)
 
         Catch excpt As Exception
+            FileClose(5, 9, 11, 12, 7, 15)
             MsgBox(excpt.ToString)
         End Try
     End Sub
@@ -825,7 +826,7 @@ Public Class frmBatch
                 Next
 
                 If Not flag1 And (BatchLines.Rows(i).Item(0) <> "") Then
-                    ReDim bl(UBound(bl) + 1)
+                    ReDim Preserve bl(UBound(bl) + 1)
                     bl(UBound(bl)) = BatchLines.Rows(i).Item(0)
                     ' After the inner loop, j is one past the old upper bound, which equals
                     ' the new upper bound, so bl(j) is the name just stored. For example, for
