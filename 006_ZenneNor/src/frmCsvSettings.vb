@@ -27,8 +27,9 @@ Partial Public Class frmCsvSettings
     Dim DelimChr As String
     ''' <summary>
     ''' Gate for saving, reordering and the view buttons. It is set True by a passed validation or
-    ''' by a grid selection in cmdAddFields and cmdSearchCriteria. It is reset to False by a failed
-    ''' check or by any edit to the title, the labels or the delimiter.
+    ''' by a grid selection in cmdSearchCriteria. It is reset to False by a failed check, by labels
+    ''' that cmdAddFields fills from the grid, or by any edit to the title, the labels or the
+    ''' delimiter.
     ''' </summary>
     Dim AddValues As Boolean
     Dim First30(30) As String
@@ -152,16 +153,18 @@ Partial Public Class frmCsvSettings
             Next L1
             ' If a field order is known, Delim_Lbl splits it on ";" into DLbl, so DLbl then holds
             ' order numbers instead of labels. Each entry is converted to Integer, and a
-            ' non-numeric entry raises an error that the Catch below shows. Without an order, the
-            ' fields keep their natural order 1..n.
+            ' non-numeric entry raises an error that the Catch below shows. Without an order, or
+            ' with one whose count differs from the labels, the fields keep their natural order 1..n.
             Dim Ord_Nbr(UBound(DLbl)) As Integer
             If TxtOrder <> "" Then
                 Delim_Lbl(TxtOrder, ";")
+            End If
+            If TxtOrder <> "" AndAlso UBound(DLbl) = UBound(Ord_Nbr) Then
                 For L1 = 1 To UBound(DLbl)
                     Ord_Nbr(L1) = CType(DLbl(L1), Integer)
                 Next L1
             Else
-                For L1 = 1 To UBound(DLbl)
+                For L1 = 1 To UBound(Ord_Nbr)
                     Ord_Nbr(L1) = L1
                 Next L1
             End If
@@ -171,7 +174,7 @@ Partial Public Class frmCsvSettings
             ' LoadSettingsCSV.
             Dim TempText As String
             TempText = CStr(Ord_Nbr(1))
-            For L1 = 2 To UBound(DLbl)
+            For L1 = 2 To UBound(Ord_Nbr)
                 TempText = TempText & ";" & CStr(Ord_Nbr(L1))
             Next L1
             VarSTY.selRef = TempText
@@ -180,6 +183,7 @@ Partial Public Class frmCsvSettings
 
         Catch excep As Exception
 
+            AddValues = False
             MessageBox.Show(excep.ToString())
 
         End Try
@@ -262,6 +266,8 @@ Partial Public Class frmCsvSettings
         Catch excep As Exception
             MessageBox.Show(excep.ToString())
         Finally
+            FileClose(8)
+            FileClose(9)
         End Try
     End Sub
     ''' <summary>
@@ -289,7 +295,7 @@ Partial Public Class frmCsvSettings
                     ' feed is stripped.
                     If Len(mRow) > NbrCols Then NbrCols = Len(mRow)
                     'put the first rows in an array for later use
-                    If I < 30 Then First30(I) = mRow
+                    If I <= 30 Then First30(I) = mRow
                 End If
             Next I
             ' If the file is shorter, the row count shrinks. For example, a limit of 200 and a 50
@@ -419,6 +425,7 @@ Partial Public Class frmCsvSettings
         Catch excep As Exception
             MessageBox.Show(excep.ToString())
         Finally
+            FileClose(7)
         End Try
     End Sub
 
@@ -475,7 +482,7 @@ Partial Public Class frmCsvSettings
         'it verify that the input file contains mixed FIELD LABELS and DATA
         Dim DefOrange As String
         Dim WText As String
-        Dim I, K, j As Integer
+        Dim I, K, j, R As Integer
         DefOrange = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.Orange).ToString
         Rows_Match = False
         WText = txtTextSelection.Text
@@ -488,6 +495,7 @@ Partial Public Class frmCsvSettings
             ' At most 150 non-empty lines are checked.
             If I >= 150 Then Exit Do
             DataOut = LineInput(8)
+            R = R + 1
             If Len(DataOut) > 0 Then I = I + 1
             If VB.Right(DataOut, 1) = Chr(12) Then
                 DataOut = Mid(DataOut, 1, Len(DataOut) - 1)
@@ -502,7 +510,7 @@ Partial Public Class frmCsvSettings
                     With Grid1
                         For K = 1 To NbrCols
                             .Col = K
-                            .Row = I
+                            .Row = R
                             If .Text = DelimChr Then
                                 Grid1.CellBackColor = System.Drawing.ColorTranslator.FromOle(CType(DefOrange, Integer))
                             End If
@@ -515,7 +523,7 @@ Partial Public Class frmCsvSettings
         MsgBox(CStr(I) & " text lines have been verified and " & CStr(j) & " delimited text lines match the Fields Labels")
         ' For example, 150 lines with 30 matches gives 30 >= 30 and passes, while 29 fails. With
         ' no non-empty lines both counts are 0 and the check passes.
-        If j >= CInt(Int(I / 5)) Then Rows_Match = True
+        If j >= CInt(Int(I / 5)) And (j > 0 Or I = 0) Then Rows_Match = True
     End Sub
 
     ''' <summary>
@@ -526,8 +534,7 @@ Partial Public Class frmCsvSettings
     End Sub
 
     ''' <summary>
-    ''' Also fired when cmdAddFields fills the labels, which is why that method sets AddValues again
-    ''' afterwards.
+    ''' Also fired when cmdAddFields fills the labels, which then need a new validation.
     ''' </summary>
     Private Sub txtTextSelection_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtTextSelection.TextChanged
         AddValues = False
@@ -747,10 +754,8 @@ Partial Public Class frmCsvSettings
                         Else
                             txtSearch.Text = Wselext
                         End If
+                        AddValues = False
                     End If
-                    ' Set even when the selection was too short to fill anything. It also restores
-                    ' the flag that the labels TextChanged handler cleared above.
-                    AddValues = True
                 End If
             Else
                 MsgBox("Error: More than one row selected")
