@@ -32,6 +32,8 @@ Partial Public Class frmDbTableFldTypes
     ''' initialised then.
     ''' </summary>
     Dim XML_Connection As String = RootDirectory & "\SetFiles\FSI_Connection.xml" 'folder to save the info
+    'name of the table whose fields are currently loaded in the grid
+    Dim LoadedTableName As String = ""
 
     ''' <summary>
     ''' Order matters: ds_connect must be read before LoadComboDB uses it, and CreateFieldsList must
@@ -67,7 +69,7 @@ Partial Public Class frmDbTableFldTypes
     ''' <summary>
     ''' Finds the connection whose name matches the chosen entry in cmbDbTable, shows its
     ''' description, opens it and lists its tables and views in cmbTables. Connection errors are
-    ''' swallowed, so an unreachable database leaves cmbTables as it was.
+    ''' reported and leave cmbTables empty.
     ''' </summary>
     Public Sub LoadCombo()
 
@@ -118,7 +120,8 @@ Partial Public Class frmDbTableFldTypes
             con.Close()
 
         Catch ex As Exception
-
+            cmbTables.Items.Clear()
+            MsgBox("LoadCombo: " & ex.Message)
         Finally
             con.Close() 'close connection
         End Try
@@ -175,7 +178,7 @@ Partial Public Class frmDbTableFldTypes
                 Exit Sub
             End If
 
-            Dim SelectSQL As String = "SELECT * FROM " & TableName
+            Dim SelectSQL As String = "SELECT * FROM [" & TableName & "]"
 
             Dim oDAdapt As New OleDbDataAdapter(SelectSQL, conn)
 
@@ -285,6 +288,7 @@ Partial Public Class frmDbTableFldTypes
             DataGrid1.DataSource = ds_fstable
             DataGrid1.DataMember = "FS_Table_Row"
             DataGrid1.Refresh()
+            LoadedTableName = TableName
             conn.Close()
             oDSet.Clear()
             ds.Clear()
@@ -308,6 +312,7 @@ Partial Public Class frmDbTableFldTypes
     ''' </summary>
     Private Sub cmbTables_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbTables.SelectedIndexChanged
 
+        LoadedTableName = ""
         DeleteInfoTemp()
         LoadTableFields()
     End Sub
@@ -411,7 +416,7 @@ Partial Public Class frmDbTableFldTypes
         Me.Close()
     End Sub
 
-    Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
+    Private Sub frmDbTableFldTypes_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Try
             ds_fstable.Dispose()
             ds_savetable.Dispose()
@@ -435,7 +440,11 @@ Partial Public Class frmDbTableFldTypes
         Dim datarowsave As DataRow = datatablesave.NewRow ' add a new row to the datatable
 
         'get the name of the table into a variable
-        Dim Filesave As String = RootDirectory & "\DataType\TableType\" & cmbTables.Text & ".xml"
+        If LoadedTableName = "" Then
+            MsgBox("Select a table before saving")
+            Exit Sub
+        End If
+        Dim Filesave As String = RootDirectory & "\DataType\TableType\" & LoadedTableName & ".xml"
 
         Try
 
@@ -452,7 +461,7 @@ Partial Public Class frmDbTableFldTypes
                 If LCase(Trim(datarow(1))) = "double" Then datarow(1) = "Double"
                 If LCase(Trim(datarow(1))) = "date" Then datarow(1) = "Date"
 
-                If InStr(LCase("string,integer,decimal,date,double"), LCase(Trim(datarow(1)))) = 0 Then
+                If InStr(",string,integer,decimal,date,double,", "," & LCase(Trim(datarow(1))) & ",") = 0 Then
                     MsgBox("The type of field: " & datarow(0) & " must be String, Integer, Decimal, Date, Double")
                     Exit Sub
                 End If
