@@ -19,6 +19,8 @@ Public Class frmDelChgOrd
         ' The Tmp_SetList table must exist in ds_set before DataMember names it, or the binding
         ' has no table to show.
         CreateSettingsTable()
+        ' The grid shows the rows in table order, so a grid row number is also a Rows index.
+        DataGridSel.AllowSorting = False
 		DataGridSel.DataSource = ds_set
         DataGridSel.DataMember = "Tmp_SetList"
         SaveOrd = True
@@ -118,7 +120,7 @@ Public Class frmDelChgOrd
         ' Cleared even when the click changes nothing, such as on the top row.
         SaveOrd = False
         rowSel = currentCell.RowNumber
-        If rowSel > 0 Then
+        If rowSel > 0 And rowSel < Datamemb.Rows.Count Then
             'clicked on the label but we need to know the corresponding column name
             Row_ToOrder = Datamemb.Rows(rowSel).Item(0)
             row_fromOrder = Datamemb.Rows(rowSel).Item(1)
@@ -163,6 +165,7 @@ Public Class frmDelChgOrd
         If Datamemb.Rows.Count = 0 Then Exit Sub
         SaveOrd = False
         rowSel = currentCell.RowNumber
+        If rowSel >= Datamemb.Rows.Count Then Exit Sub
         Row_ToOrder = Datamemb.Rows(rowSel).Item(0)
         row_fromOrder = Datamemb.Rows(rowSel).Item(1)
         rowSel = currentCell.RowNumber
