@@ -268,8 +268,8 @@ Public Class frmFieldsType
             ' the grid.
             For Each rowTS In tablaTS.Rows
                 rowTS(1) = LCase(rowTS(1))
-                ' InStr returns 0 when the trimmed type does not occur in the comma list.
-                If (InStr("varchar,integer,decimal,date", Trim(rowTS(1)))) = 0 Then
+                ' InStr returns 0 when the trimmed type is not a whole entry of the comma list.
+                If (InStr(",varchar,integer,decimal,date,", "," & Trim(rowTS(1)) & ",")) = 0 Then
                     MsgBox("The type of field: " & rowTS(0) & " must be varchar, integer, decimal, date")
                     Exit Sub
                 End If
