@@ -41,7 +41,8 @@ Public Class frmImport
     ''' Runs three passes: filter the current settings into Keep_settings, filter the chosen
     ''' file into Temp_settings, then rebuild FileSettings from both. File numbers 8, 9 and 13
     ''' are reused across passes, so each pass closes its handles before the next one opens
-    ''' them. Any exception silently ends the pass it happens in.
+    ''' them. Any exception silently ends the pass it happens in, except during the merge,
+    ''' where the backup is copied back over FileSettings and the user is told.
     ''' </summary>
     Private Sub cmdImport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdImport.Click
         Dim wait_frm As New frmWait
@@ -54,6 +55,8 @@ Public Class frmImport
         Dim buf As String
         Dim Rec_Already As Boolean
         Dim X As SelSt
+        Dim Backup_file As String = ""
+        Dim Merging As Boolean = False
 
         Import_ok = True
         Dorvitia_file = False
@@ -79,13 +82,18 @@ Public Class frmImport
             Keep_settings = RootDirectory & "\SetFiles\DorvitiaSet_Keep.fss"
             Temp_settings = RootDirectory & "\SetFiles\FS_Temp.fss"
             ' Backs up the current settings by replacing the last four characters with a
-            ' number from 1 to 1000 plus ".fss", so "Set.fss" becomes, for example,
-            ' "Set537.fss".
-            FileCopy(FileSettings, Mid(FileSettings, 1, Len(FileSettings) - 4) & CInt(Int(1000 * Rnd() + 1)) & ".fss")
+            ' number from 1 to 1000, moved up past any backup already present, plus ".fss",
+            ' so "Set.fss" becomes, for example, "Set537.fss".
+            cpt = CInt(Int(1000 * Rnd() + 1))
+            Do While System.IO.File.Exists(Mid(FileSettings, 1, Len(FileSettings) - 4) & cpt & ".fss")
+                cpt = cpt + 1
+            Loop
+            Backup_file = Mid(FileSettings, 1, Len(FileSettings) - 4) & cpt & ".fss"
+            FileCopy(FileSettings, Backup_file)
             FileOpen(8, FileSettings, OpenMode.Input)
             FileOpen(9, Keep_settings, OpenMode.Output)
             ' A line is kept only if it has at least nine commas (ten or more fields) and a
-            ' keyword appears within its first 14 characters. Dorvitia_file records that at
+            ' keyword appears within its first 15 characters. Dorvitia_file records that at
             ' least one line was kept.
             Do Until EOF(8)
                 buf = LineInput(8)
@@ -99,7 +107,7 @@ Public Class frmImport
                     Next
                     If cpt < 9 Then Import_ok = False
                     For I = 1 To UBound(Key_words)
-                        If InStr(Mid(buf, 1, 14), Key_words(I)) > 0 And Import_ok Then
+                        If InStr(Mid(buf, 1, 15), Key_words(I)) > 0 And Import_ok Then
                             PrintLine(9, buf)
                             Dorvitia_file = True
                         End If
@@ -130,7 +138,7 @@ Public Class frmImport
                     Next
                     If cpt < 9 Then Import_ok = False
                     For I = 1 To UBound(Key_words)
-                        If InStr(Mid(buf, 1, 14), Key_words(I)) > 0 And Import_ok Then
+                        If InStr(Mid(buf, 1, 15), Key_words(I)) > 0 And Import_ok Then
                             PrintLine(9, buf)
                             Same_label = True
                         End If
@@ -145,6 +153,7 @@ Public Class frmImport
         ' Only the second pass decides this, because the flag was reset before the chosen file
         ' was read.
         If Not Import_ok Then
+            wait_frm.Hide()
             MsgBox("This File does not have a correct format")
             Exit Sub
         End If
@@ -153,6 +162,7 @@ Public Class frmImport
             ' The merge runs only when both filtered files kept at least one line. Otherwise
             ' FileSettings is left as it was and the count shown is 0.
             If Same_label And Dorvitia_file Then
+                Merging = True
                 FileOpen(9, FileSettings, OpenMode.Output)
                 FileOpen(8, Temp_settings, OpenMode.Input)
                 FileOpen(13, Keep_settings, OpenMode.Input)
@@ -230,6 +240,7 @@ Public Class frmImport
                 Loop
                 FileClose(8)
                 FileClose(9)
+                Merging = False
             End If
             wait_frm.Hide()
             ' Shown after the merge, or with 0 when the merge was skipped.
@@ -237,6 +248,12 @@ Public Class frmImport
             ' Settings_XML runs again when the form closes, through OnClosing.
             Settings_XML()
         Catch ex As Exception
+            If Merging Then
+                FileClose(8, 9, 13)
+                FileCopy(Backup_file, FileSettings)
+                wait_frm.Hide()
+                MsgBox("This File does not have a correct format")
+            End If
         End Try
     End Sub
 
