@@ -53,6 +53,7 @@ Public Class frmManagement
             End If
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
+            FileClose(8)
         End Try
 
     End Sub
@@ -122,6 +123,7 @@ Public Class frmManagement
             End If
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
+            FileClose(8, 9)
         End Try
 
     End Sub
