@@ -84,8 +84,8 @@ Friend Class frmSelection
         Me.Dispose()
     End Sub
     ''' <summary>
-    ''' Removes the entry at STPosition. Its text on Grid1 is recoloured black and its row status
-    ''' cleared, then the entry is blanked and the list is rebuilt without blank entries. Reference
+    ''' Removes the entry at STPosition. Its text on Grid1 is recoloured black and, unless it is a
+    ''' DetailColumn, its row status cleared, then the entry is blanked and the list is rebuilt without blank entries. Reference
     ''' entries numbered 1, 2, 3 lose number 2 and the 3 becomes 2, keeping OrdNbr contiguous; the
     ''' deleted entry is not renumbered because its SelType is already empty.
     ''' </summary>
@@ -97,7 +97,9 @@ Friend Class frmSelection
                 Dim OrdTmp As Long
                 Dim ctr As Short
                 MarkText(frmSettings.DefInstance.Grid1, STY(STPosition).SelRow, STY(STPosition).SelCol, STY(STPosition).SelLen, System.Drawing.ColorTranslator.ToOle(Color.Black).ToString())
-                RowStatus(STY(STPosition).SelRow, "")
+                If STY(STPosition).SelType <> "DetailColumn" Then
+                    RowStatus(STY(STPosition).SelRow, "")
+                End If
                 STY(STPosition).SelType = ""
                 STY(STPosition).SelRow = 0
                 STY(STPosition).SelCol = 0
@@ -114,7 +116,7 @@ Friend Class frmSelection
                 ReDim TempST(0)
                 For ctr = 1 To UBound(STY)
                     If STY(ctr).SelType = "HeaderRef" Or STY(ctr).SelType = "DetailColumn" Or STY(ctr).SelType = "DetailRowRef" Or STY(ctr).SelType = "FooterRef" Then
-                        If STY(ctr).OrdNbr > OrdTmp Then
+                        If OrdTmp > 0 And STY(ctr).OrdNbr > OrdTmp Then
                             STY(ctr).OrdNbr = STY(ctr).OrdNbr - 1
                         End If
                     End If
