@@ -601,6 +601,7 @@ Friend Class frmStart
             Loop
             FileClose(6)
         Catch ex As Exception
+            FileClose(6)
         End Try
     End Sub
     Private Sub LinkLabel1_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
@@ -683,9 +684,13 @@ Friend Class frmStart
             End If
             '-- OPEN RECORD TYPES OF THE DESIGNATED FILE
             lblComment.Text = ""
-            ' The dialog result is not checked, so filex takes whatever FileName holds when the
-            ' dialog closes.
-            CommonDialog1.ShowDialog()
+            ' A cancelled dialog ends the open here while no file was chosen before; otherwise
+            ' filex takes FileName, which after a cancel is still the file opened last.
+            If CommonDialog1.ShowDialog() <> System.Windows.Forms.DialogResult.OK AndAlso CommonDialog1.FileName = "" Then
+                CommonDialog1.InitialDirectory = RootDirectory
+                fWaitEx.Hide()
+                Exit Sub
+            End If
             ' Assigned after ShowDialog, so it only affects the next time the dialog opens.
             CommonDialog1.InitialDirectory = RootDirectory
             ' filex is shared with the export routines, so they always work on the most recently
@@ -702,11 +707,13 @@ Friend Class frmStart
         Try
             ' After the copy, filex points at the temporary file, so ExtendFile, ReadUnix and
             ' AddBlankLines work on the copy while lblSelectedFile still shows the original name.
-            ' If the copy fails, filex keeps the original path.
+            ' If the copy fails, the error is shown and the open stops.
             FileCopy(filex, FILEX1)
             filex = FILEX1
-        Catch
-
+        Catch ex As Exception
+            MessageBox.Show(ex.ToString)
+            fWaitEx.Hide()
+            Exit Sub
         End Try
 
         Try
@@ -765,8 +772,8 @@ Friend Class frmStart
                 FieldX(LL0) = MyRead
             Loop
             FileClose(5)
-            ' Channel 6 stays open for the whole scan and is closed only after the loop, so an
-            ' exception inside the loop ends the scan in the Catch.
+            ' Channel 6 stays open for the whole scan and is closed after the loop, or in the
+            ' Catch when an exception inside the loop ends the scan.
             FileOpen(6, FileSettings, OpenMode.Input)
             ReDim ST(0)
             ' DelimFile goes True only when a "Delimited_" title is matched below; the exports
@@ -779,8 +786,7 @@ Friend Class frmStart
             Dim count As Integer
             ' STV(1) receives the matched delimited title record.
             ReDim STV(1)
-            ' Collects one entry per DetailPivot record; the test UBound(ListVal3) = 1 below uses
-            ' it to notice the first DetailPivot of the scan.
+            ' Collects one entry per DetailPivot record.
             Dim ListVal3(0) As SelSt '-- THIS VARIABLE IS USED FOR TITLE STATUS
             DsavedOK = False
             '-- VALIDATE TITLES STATUS
@@ -944,10 +950,9 @@ Friend Class frmStart
                         DsavedOK = True
                         ' --- LOOK IF A LIST OF VALUES WAS CREATED AND USED FOR THIS FIELD
                         ReDim ListOfValues(0)
-                        ' ListOfValues is emptied for every DetailPivot but filled only for the
-                        ' first DetailPivot of the scan; later DetailPivot records match on their
-                        ' own text alone.
-                        If Not VarSTX.ListName = "" And UBound(ListVal3) = 1 Then
+                        ' ListOfValues is emptied for every DetailPivot and filled from the list
+                        ' named by that record, if any.
+                        If Not VarSTX.ListName = "" Then
                             CreateListOfValues(VarSTX.ListName)
                         End If
                         'SEARCHES THE ENTIRE REPORT IN CASE THAT SOMETHING
@@ -1120,6 +1125,7 @@ Friend Class frmStart
             End If
             lblComment.Visible = False
         Catch
+            FileClose(6)
         End Try
         '-- END OPEN SETTINGS FILE TO GET ALL FIELDS OF EACH REPORT TITLE
         '--MODIFIED ON 12/17/2003
@@ -1528,7 +1534,7 @@ Friend Class frmStart
         End Try
     End Sub
     Private Sub cmdXMLandXSLT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdXMLandXSLT.Click
-        ' A new wait form for each click; it is closed only on the normal path.
+        ' A new wait form for each click; it is closed on the normal path and in the Catch.
         Dim fwait1 As New frmWait
         Try
             fwait1.Show()
@@ -1567,6 +1573,7 @@ Friend Class frmStart
             XMLBrowser = False
             CSV_XMLBrowser = False
         Catch ex As Exception
+            fwait1.Close()
             MessageBox.Show(ex.ToString)
         End Try
     End Sub
@@ -2042,12 +2049,14 @@ Friend Class frmStart
             Else
                 MsgBox("The report is not certified")
             End If
-            ' The flags are reset after the browser is shown. On an exception the empty Catch
-            ' shows nothing, and fwait1 stays open.
+            ' The flags are reset after the browser is shown. On an exception the Catch closes
+            ' fwait1 and shows the error.
             fwait1.Close()
             CSV_XMLBrowser = False
             XMLBrowser = False
         Catch ex As Exception
+            fwait1.Close()
+            MessageBox.Show(ex.ToString)
         End Try
     End Sub
 End Class
