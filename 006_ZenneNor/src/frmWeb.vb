@@ -23,6 +23,10 @@ Public Class frmWeb
     ''' empty.
     ''' </summary>
     Dim ColorArray() As String
+    ''' <summary>
+    ''' True while cmdSave_Click shortens the page name, so the grid is not reloaded meanwhile.
+    ''' </summary>
+    Dim SkipReload As Boolean = False
 
     Public Sub New()
         MyBase.New()
@@ -43,6 +47,12 @@ Public Class frmWeb
     Private Sub frmListValues_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ds_batch.ReadXml(XML_Web)
+            If ds_batch.Tables("PageLines") Is Nothing Then
+                Dim tblNew As DataTable = ds_batch.Tables.Add("PageLines")
+                For Each colName As String In New String() {"Sequence", "Page_Name", "Page_Path", "Files_Pattern", "Files_Folder", "Links_Path", "Active_Page", "HtmlBackground", "HtmlTitle"}
+                    tblNew.Columns.Add(colName, GetType(System.String))
+                Next
+            End If
             Me.CreateListOfValueTable()
             Me.LoadListCombo()
             LoadColors()
@@ -259,7 +269,9 @@ Public Class frmWeb
             ' Keeps only the text before the first dot, e.g. "Reports.html" becomes "Reports". The
             ' batch line adds ".html" itself.
             If InStr(1, cmbListVal.Text, ".") > 0 Then
+                SkipReload = True
                 cmbListVal.Text = Mid(cmbListVal.Text, 1, InStr(1, cmbListVal.Text, ".") - 1)
+                SkipReload = False
             End If
             MsgBox("The batch Web_Files.bat has been updated")
             ' Removes the page's old rows before the grid rows are added back, so a save replaces
@@ -335,6 +347,7 @@ Public Class frmWeb
             Next
             FileClose(5)
         Catch ex As Exception
+            FileClose(5)
             MsgBox(ex.ToString)
         End Try
 
@@ -457,6 +470,7 @@ Public Class frmWeb
     ''' remain.
     ''' </summary>
     Private Sub cmbListVal_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbListVal.SelectedIndexChanged
+        If SkipReload Then Return
         Try
             Me.DeleteInfoTemp()
             Me.LoadListVal()
@@ -468,10 +482,11 @@ Public Class frmWeb
     End Sub
 
     ''' <summary>
-    ''' Also fires on every keystroke and on the name trimming in cmdSave_Click, reloading the grid
-    ''' each time.
+    ''' Also fires on every keystroke, reloading the grid each time. The name trimming in
+    ''' cmdSave_Click does not reload it.
     ''' </summary>
     Private Sub cmbListVal_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbListVal.TextChanged
+        If SkipReload Then Return
         Try
             Me.DeleteInfoTemp()
             Me.LoadListVal()
