@@ -203,10 +203,11 @@ Partial Module modMain
                 Next
                 PrintLine(1)
                 For Each drh In dtih.Rows
+                    Array.Clear(Headerlayout, 0, Headerlayout.Length)
                     For Each drc As DataColumn In dtih.Columns
                         For i = 0 To UBound(ST)
                             If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drh.Item(drc))
+                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drh.Item(drc).ToString)
                             End If
                         Next
                     Next
@@ -217,7 +218,7 @@ Partial Module modMain
                             For Each drc As DataColumn In dtid.Columns
                                 For i = 0 To UBound(ST)
                                     If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                        Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc))
+                                        Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc).ToString)
                                     End If
                                 Next
                             Next
@@ -229,7 +230,7 @@ Partial Module modMain
                                     For Each drc As DataColumn In dtif.Columns
                                         For i = 0 To UBound(ST)
                                             If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drf.Item(drc))
+                                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drf.Item(drc).ToString)
                                             End If
                                         Next
                                     Next
@@ -262,7 +263,7 @@ Partial Module modMain
                     For Each drc As DataColumn In dtid.Columns
                         For i = 0 To UBound(ST)
                             If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc))
+                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc).ToString)
                             End If
                         Next
                     Next
@@ -275,17 +276,21 @@ Partial Module modMain
             FileClose(1)
             dsi.Dispose()
         Catch Excp As Exception
+            FileClose(1)
             MsgBox(Excp.ToString)
         End Try
     End Sub
     ''' <summary>
     ''' Prepares one value for CSV in three steps. Leading-zero protection comes first, then double
-    ''' quotes are doubled, then the value is wrapped in quotes if it holds a comma. GetFSISetting
+    ''' quotes are doubled, then the value is wrapped in quotes if it holds a comma, the separator
+    ''' or a double quote. GetFSISetting
     ''' is called on every use, so the parameter file is re-read for each value.
     ''' </summary>
     Public Function CsvFormat(ByVal vectstr As String) As String
         Dim dtstr, leadstr As String
         leadstr = GetFSISetting("LeadingZeroes")
+        Dim sepstr As String = GetFSISetting("CsvSep")
+        If sepstr = "" Then sepstr = ","
         ' Only runs when LeadingZeroes is "yes". An apostrophe is added in front of numeric,
         ' non-date text that starts with "0" but is not a decimal like "0.5" or "0,5" and is not
         ' "0" itself. For example, "00123" becomes "'00123".
@@ -297,9 +302,9 @@ Partial Module modMain
             ' An embedded quote is doubled, so He said "hi" becomes He said ""hi"".
             vectstr = Replace(vectstr, Chr(34), Chr(34) + Chr(34), 1, -1, CompareMethod.Binary)
         End If
-        ' The check is for a literal comma, whatever separator Create_Excel_Dataset uses. A value
-        ' with quotes but no comma is doubled but not wrapped.
-        If InStr(1, vectstr, ",", CompareMethod.Binary) > 0 Then 'check Strings with commas
+        ' The check is for a literal comma, the separator Create_Excel_Dataset uses, or a double
+        ' quote, so a value with quotes is both doubled and wrapped.
+        If InStr(1, vectstr, ",", CompareMethod.Binary) > 0 Or InStr(1, vectstr, sepstr, CompareMethod.Binary) > 0 Or InStr(1, vectstr, Chr(34), CompareMethod.Binary) > 0 Then 'check Strings with commas
             vectstr = Chr(34) + vectstr + Chr(34)
         End If
         dtstr = vectstr
@@ -408,7 +413,7 @@ Partial Module modMain
                 Next
                 Do While Not EOF(5)
                     filelinex = LineInput(5)
-                    If InStr(filelinex, freports) > 0 Then
+                    If InStr(filelinex, freports) > 0 And Len(freports) > 0 Then
                         For y = 1 To how_many_lines
                             PrintLine(6, "")
                         Next y
@@ -434,6 +439,7 @@ Partial Module modMain
                 ' caller's path is left unchanged.
                 FileCopy(filex2, filex1)
             Catch exm As Exception
+                FileClose(5, 6)
                 MessageBox.Show(exm.ToString)
 
             End Try
