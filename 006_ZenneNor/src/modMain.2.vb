@@ -87,6 +87,7 @@ Partial Module modMain
         Dim Sorted As Boolean
         Dim arrDetail() As SelSt
         Dim arrDetailValue() As String
+        Dim Drain As Short = 0
 
         ' Every list keeps index 0 empty and fills from 1, so `UBound` equals the number of
         ' entries and the loops below start at 1.
@@ -119,9 +120,9 @@ Partial Module modMain
                 ReDim Preserve HdPivot(UBound(HdPivot) + 1)
                 HdPivot(UBound(HdPivot)) = ST(J1)
                 DetPivot = True
-                ReDim ListOfValues(0)
-                ' `ListOfValues` is reset on every `DetailPivot` entry and filled from a list only
-                ' for the first one.
+                If UBound(HdPivot) = 1 Then ReDim ListOfValues(0)
+                ' `ListOfValues` is reset and filled from a list only for the first `DetailPivot`
+                ' entry.
                 If ST(J1).ListName <> "" And UBound(HdPivot) = 1 Then
                     CreateListOfValues(ST(J1).ListName)
                 End If
@@ -287,10 +288,15 @@ Partial Module modMain
         ClientRef = Mcr + 20
         ReDim Pro(2, ClientRef)
 
-        ' Each pass reads one line, classifies it into the last slot, handles whatever row sits at
-        ' `ClientPivot`, then shifts the window left by one.
+        ' Each pass reads one line (a blank one once the file has ended), classifies it into the
+        ' last slot, handles whatever row sits at `ClientPivot`, then shifts the window left by one.
         Do
-            ClDetLabel = LineInput(3)
+            If EOF(3) Then
+                Drain = Drain + 1
+                ClDetLabel = ""
+            Else
+                ClDetLabel = LineInput(3)
+            End If
             ' Form-feed characters at either end of the line are removed so page breaks do not
             ' shift column positions.
             If Microsoft.VisualBasic.Right(ClDetLabel, 1) = Chr(12) Then
@@ -307,7 +313,7 @@ Partial Module modMain
             toDelete = False
             ' A row is dropped when the text at any `DelSelectedRow` position matches exactly,
             ' without trimming; a dropped row never enters the window.
-            If UBound(DelSt) >= 1 Then
+            If UBound(DelSt) >= 1 And Drain = 0 Then
                 For J = 1 To UBound(DelSt)
                     If Mid(ClDetLabel, DelSt(J).SelCol, DelSt(J).SelLen) = DelSt(J).SelText And DelSt(J).SelType = "DelSelectedRow" Then
                         toDelete = True
@@ -509,8 +515,8 @@ Partial Module modMain
 
                         If OpenHeader = True Then
                             PrintLine(5, Space(5) + "</subreport>")
-                            OpenHeader = True
                         End If
+                        OpenHeader = True
                         PrintLine(5, Space(5) + "<subreport>")
                         OnePivot = False
                         PrintLine(5, Space(10) + "<detail_labels>")
@@ -575,6 +581,7 @@ Partial Module modMain
                     ' offsets.
                     For J = 1 To UBound(FoRfSt)
                         S1 = True
+                        searchArr2(J) = ""
                         'These lines have been inverted
                         If FoRfSt(J).RefRows > 0 Then
                             SL = ClientPivot + FoRfSt(J).RefRows
@@ -587,7 +594,7 @@ Partial Module modMain
                         End If
                         'If the string is not long enough, avoid Error message
                         If S1 = True And Len(Pro(2, ClientPivot + FoRfSt(J).RefRows) + ProValues) >= FoRfSt(J).SelCol + FoRfSt(J).SelLen - 1 Then
-                            ' `searchArr2(J)` keeps its value when the check fails.
+                            ' `searchArr2(J)` stays empty when the check fails.
                             searchArr2(J) = Mid(Pro(2, ClientPivot + FoRfSt(J).RefRows), FoRfSt(J).SelCol, FoRfSt(J).SelLen)
                         End If
                     Next
@@ -614,10 +621,12 @@ Partial Module modMain
                     Pro(2, z1 - 1) = Pro(2, z1)
                 Next
             End If
-        Loop Until EOF(3) = True Or ClientRef = 30
+        Loop Until EOF(3) = True And Drain >= ClientRef - ClientPivot
 
-        ' A closing `subreport` tag is always written to end the last group.
-        PrintLine(5, Space(5) + "</subreport>")
+        ' A closing `subreport` tag ends the last group when one was opened.
+        If OpenHeader = True Then
+            PrintLine(5, Space(5) + "</subreport>")
+        End If
         PrintLine(5, "</report>")
         FileClose(3)
         FileClose(5)
