@@ -162,6 +162,7 @@ Partial Module modMain
 		''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 		'B) Convert to HTML
 		'UPGRADE_WARNING: Open has been changed to an API function call Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="14CAFE6B-1AD9-476D-98ED-83319779C887"'
+		Try
 		FileOpen(2, XMLFileOutput, OpenMode.Input)
 		'UPGRADE_WARNING: Open has been changed to an API function call Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="14CAFE6B-1AD9-476D-98ED-83319779C887"'
 		FileOpen(3, HTMLFileOutput, OpenMode.Output)
@@ -383,8 +384,10 @@ Partial Module modMain
 		PrintLine(3, "</BODY>")
 		PrintLine(3, "</HTML>")
 		
-		FileClose(2)
-		FileClose(3)
+		Finally
+			FileClose(2)
+			FileClose(3)
+		End Try
 	End Sub
 	
 	''' <summary>
