@@ -54,8 +54,9 @@ Partial Module modMain
 			If ST(j).SelType = "DetailColumn" Then
 				TF = True
 			End If
-			If ST(j).SelType = "DetalilRowRef" Then
+			If ST(j).SelType = "DetailRowRef" Then
 				hD = True
+				TF = True
 			End If
 			If ST(j).SelType = "FooterRef" Then
 				FL = True
@@ -91,6 +92,8 @@ Partial Module modMain
 			Else
 				Print(10, "detail_labels?,detail_values+")
 			End If
+		ElseIf FL Then
+			Print(10, "footer?")
 		End If
 		
 		PrintLine(10, ")>")
