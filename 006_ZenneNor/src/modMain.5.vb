@@ -52,8 +52,8 @@ Partial Module modMain
         Dim Space50 As String
         Dim HeaderPivotPresent As Boolean
         ' LocalHeaderPivotRows and LocalHeaderRefRows track the largest and smallest RefRows among
-        ' HeaderPivot and HeaderRef selections; HeaderPivotRows is fed only by DetailPivot and
-        ' DetailRowRef RefRows.
+        ' HeaderPivot and HeaderRef selections, LocalHeaderRefRows also taking negative DetailRowRef
+        ' offsets; HeaderPivotRows is fed only by DetailPivot and DetailRowRef RefRows.
         Dim LocalHeaderPivotRows As Short
         Dim HeaderPivotRows As Short
         Dim LocalHeaderRefRows As Short
@@ -119,6 +119,7 @@ Partial Module modMain
 
             If ST(J).SelType = "DetailRowRef" Then
                 If ST(J).RefRows > HeaderPivotRows Then HeaderPivotRows = ST(J).RefRows
+                If ST(J).RefRows < LocalHeaderRefRows Then LocalHeaderRefRows = ST(J).RefRows
                 ReDim Preserve DetailRowRef(UBound(DetailRowRef) + 1)
                 DetailRowRef(UBound(DetailRowRef)) = ST(J)
             End If
@@ -231,7 +232,7 @@ Partial Module modMain
         If HeaderPivotRows > LastRowValue Then LastRowValue = HeaderPivotRows
         If (FooterPivotRows - FooterRefRows) > LastRowValue Then LastRowValue = (FooterPivotRows - FooterRefRows)
         ' CalculatedRowCount is the window slot of the line being acted on. It is chosen so the
-        ' most negative header or footer offset still lands at slot 2. Example: a HeaderRef
+        ' most negative header, footer or detail row offset still lands at slot 2. Example: a HeaderRef
         ' minimum of -3 and a FooterRef minimum of -1 give 2 - (-3) = 5, and 5 + (-3) = 2. With no
         ' negative offsets it is 2.
         If LocalHeaderRefRows < FooterRefRows Then CalculatedRowCount = (2 - LocalHeaderRefRows) Else CalculatedRowCount = (2 - FooterRefRows)
@@ -289,11 +290,17 @@ Partial Module modMain
         ' 6 and up. Slot 0 is never used.
         ProLine = LastRowValue + 20
         ReDim Pro(2, ProLine)
-        ' ProLine keeps its value throughout, so the exit test depends on end of input, except
-        ' that a LastRowValue of 10 ends the loop after one pass. The last lines read are
-        ' classified but have not yet shifted down to CalculatedRowCount when reading stops.
+        ' ProLine keeps its value throughout. After end of input, blank lines are fed in until
+        ' the last line read has shifted down to CalculatedRowCount and been acted on.
+        Dim DrainCount As Short
+        DrainCount = 0
         Do
-            LastReportLine = LineInput(3)
+            If EOF(3) Then
+                LastReportLine = ""
+                DrainCount = DrainCount + 1
+            Else
+                LastReportLine = LineInput(3)
+            End If
             ' A form feed is removed from either end of the line. A leading one would otherwise
             ' shift every fixed column by one.
             If StrComp(VB.Right(LastReportLine, 1), Chr(12)) = 0 Then
@@ -726,7 +733,7 @@ Partial Module modMain
                     Pro(2, J - 1) = Pro(2, J)
                 Next J
             End If
-        Loop Until EOF(3) = True Or ProLine = 30
+        Loop Until DrainCount >= ProLine - CalculatedRowCount
         FileClose(3)
         FileClose(4)
 
