@@ -344,6 +344,7 @@ Partial Module modMain
             ' Any open or read failure lands here after the error is shown, and no output beyond
             ' that point is written.
             MessageBox.Show(exErr.ToString)
+            FileClose(5, 6)
         End Try
 
     End Sub
@@ -367,7 +368,7 @@ Partial Module modMain
 
             Do Until EOF(8)
                 ' Fields are read strictly in this fixed order. If the field count is not a
-                ' multiple of eleven, Input fails past the end, the empty Catch swallows it, and
+                ' multiple of eleven, Input fails past the end, the Catch swallows it, and
                 ' no XML is written.
                 Input(8, VarSTY.SelType)
                 Input(8, VarSTY.SelText)
@@ -407,7 +408,7 @@ Partial Module modMain
             ds_set.Clear()
 
         Catch exErr As Exception
-
+            FileClose(8)
         End Try
     End Sub
 
