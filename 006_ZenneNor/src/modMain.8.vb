@@ -12,6 +12,7 @@ Partial Module modMain
         ' The first pass only measures column widths. The file is closed and opened again further
         ' down, so the second pass reads it from its first line.
         FileOpen(4, XMLFileOutput, OpenMode.Input)
+        Try
         Dim ReportLine As String
         Dim HeadingPart As Boolean
         Dim InDetailPart As Boolean
@@ -193,6 +194,7 @@ Partial Module modMain
                 ColCountLab = 1
             End If
             If ROnly And InStrRev(ReportLine, "/") > 2 Then
+                If ColCountLab > UBound(ColSizevc) Then ReDim Preserve ColSizevc(ColCountLab)
                 PrintLine(3, "      <th width=""" & ColSizevc(ColCountLab) & """" & " align=""center"">" & GetXML(ReportLine) & "</th>")
                 ColCountLab = ColCountLab + 1
             End If
@@ -277,6 +279,9 @@ Partial Module modMain
         FileClose(filenum)
         filenum = 3
         FileClose(filenum)
+        Finally
+            FileClose(2, 3, 4)
+        End Try
 
     End Sub
 
