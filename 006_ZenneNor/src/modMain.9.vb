@@ -23,6 +23,7 @@ Partial Module modMain
             FileClose(6)
             FileCopy(filex2, filex1)
         Catch ex As Exception
+            FileClose(5, 6)
             MessageBox.Show(ex.ToString())
         End Try
 	End Sub
