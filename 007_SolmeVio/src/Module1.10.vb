@@ -57,6 +57,7 @@ Partial Module Module1
         ' The DTD is first written to a temporary file under RootDirectory, whose name also ends
         ' in RndVal, using file number 13.
         FileOpen(13, SelF, OpenMode.Output)
+        Try
         PrintLine(13, "<!ELEMENT report (subreport+)>")
         PrintLine(13, Space(3) & "<!ELEMENT subreport (detail_labels?,detail_values+)>")
         Print(13, Space(6) & "<!ELEMENT detail_labels (")
@@ -82,7 +83,9 @@ Partial Module Module1
             PrintLine(13, Space(9) & "<!ATTLIST " & BlankOff(FldArray(i)) & " id ID #IMPLIED>")
         Next
 
-        FileClose(13)
+        Finally
+            FileClose(13)
+        End Try
 
         Try
             ' Only the copy to FSOutput and the deletion of the temporary file are inside the Try,
@@ -194,6 +197,16 @@ Partial Module Module1
             Next
             ds.Clear()
         Catch ex As Exception
+            If GenerateLog Then
+                FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
+                PrintLine(12, "StreamLine")
+                PrintLine(12, Now())
+                PrintLine(12, ex.Message)
+                FileClose(12)
+            End If
+        Finally
+            FileClose(2)
+            FileClose(1)
         End Try
     End Sub
 
