@@ -192,6 +192,8 @@ Partial Module Module1
                     Next
                     If Key1 = Key2 And Not Key1 = "" Then
                         GenerateMultiplePdf = True
+                    Else
+                        GenerateMultiplePdf = False
                     End If
 
                     'Starts Nos-0039
@@ -344,6 +346,7 @@ Partial Module Module1
                                 crFormatOpt3.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
                             End If
                             cr.Export()
+                            cr.Close()
                         Else
                             If GenerateLog Then
                                 FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
@@ -369,6 +372,9 @@ Partial Module Module1
                 PrintLine(12, ex.Message)
                 FileClose(12)
             End If
+        Finally
+            cr.Close()
+            cr.Dispose()
         End Try
     End Sub
     Public Sub FSI_Version()

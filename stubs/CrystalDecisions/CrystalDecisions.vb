@@ -59,6 +59,16 @@ Namespace Global.CrystalDecisions.CrystalReports.Engine
             Dim dest As CrystalDecisions.Shared.DiskFileDestinationOptions = mExportOptions.DestinationOptions
             mDataSource.WriteXml(dest.DiskFileName, System.Data.XmlWriteMode.WriteSchema)
         End Sub
+
+        ' Unloads the report; Load can take another.
+        Public Sub Close()
+            mFileName = Nothing
+            mDataSource = Nothing
+        End Sub
+
+        Public Sub Dispose()
+            Close()
+        End Sub
     End Class
 
 End Namespace
