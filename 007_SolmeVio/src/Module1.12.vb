@@ -104,7 +104,7 @@ Partial Module Module1
                     ' Matching is case-sensitive, and the three checks are independent: a line
                     ' holding both the title and the column-label text gets 15 blanks for each, 30
                     ' in all, before it is written.
-                    If InStr(scanfile0, label1, CompareMethod.Binary) > 0 Then
+                    If InStr(scanfile0, label1, CompareMethod.Binary) > 0 And Len(label1) > 0 Then
                         For h1 = 1 To 15
                             PrintLine(6, "")
                         Next
@@ -129,7 +129,8 @@ Partial Module Module1
                 FileCopy(filex2, filex1)
                 Kill(filex2) 'Kill temp file
             Catch Ex As Exception
-
+                FileClose(5, 6)
+                Throw
             End Try
         End If
     End Sub
