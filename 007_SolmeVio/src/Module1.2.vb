@@ -78,9 +78,11 @@ Partial Module Module1
         RootDirectory = Prog_folder & "\Dorvitia Stream\Dorvitia Stream Integration"
 
         LogRuntimeMain = RootDirectory & "\Log\FSI_Runtime.log"
-        ' RndVal is only assigned further down, so this name takes whatever RndVal holds at this
-        ' moment. LogTemp and tmp_filex are built after the assignment and get this run's fresh
-        ' value. Moving this line changes which runtime log file the run writes to.
+        ' Builds a per-run number for temp and warning file names from the clock and Rnd. Example:
+        ' millisecond 499, minute 9, second 29 and Rnd 0.5 give Int(500 × 10 × 30 × 1.5) = 225000.
+        ' Every factor is at least 1, so the result is never zero.
+        RndVal = Int((Now.Millisecond + 1) * (Now.Minute + 1) * (Now.Second + 1) * (Rnd() + 1))
+        ' The runtime log, LogTemp and tmp_filex all take this run's RndVal.
         LogRuntime = RootDirectory & "\Log\Temp_Runtime_logfile" & RndVal
         FSI_Parameters = RootDirectory & "\SetFiles\FSI_Parameters.xml"
     End Sub
@@ -108,15 +110,11 @@ Partial Module Module1
         Dim MyMoveInput As String
         Dim go_on As Boolean
         Dim RunFileDel As Boolean
+        Dim KeepInput As Boolean
 
         Dim tPivot As Boolean
         Dim RepStart As String
         Dim ExistOut As Boolean
-
-        ' Builds a per-run number for temp and warning file names from the clock and Rnd. Example:
-        ' millisecond 499, minute 9, second 29 and Rnd 0.5 give Int(500 × 10 × 30 × 1.5) = 225000.
-        ' Every factor is at least 1, so the result is never zero.
-        RndVal = Int((Now.Millisecond + 1) * (Now.Minute + 1) * (Now.Second + 1) * (Rnd() + 1))
 
         ' Timestamp suffix from year down to millisecond, each unpadded part preceded by an
         ' underscore. It is cleared before conversion unless argument 6 is Extend.
@@ -261,12 +259,12 @@ Partial Module Module1
                 ' conversion Try, so an unreadable settings file surfaces there as a logged
                 ' exception.
                 If exist2.Exists Then
-                    Console.WriteLine("Settings File: " & CmdArgs(2) & " " & fSelectSet)
+                    Console.WriteLine("Settings File: " & CmdArgs(2) & " " & If(CmdArgs.Length >= 5, CmdArgs(4), ""))
                     Log_settings_file = CmdArgs(2).ToString
                     MySet = CmdArgs(2)
 
                 Else
-                    Console.WriteLine("Can not find Settings file - " & MySet)
+                    Console.WriteLine("Can not find Settings file - " & CmdArgs(2).ToString)
                     Log_settings_file = "Error.Can not find Settings file - " & CmdArgs(2).ToString
                     go_on = False
                 End If
@@ -325,8 +323,8 @@ Partial Module Module1
                             ' outputs or .csv for CSV, then is placed in FSOutput. Example:
                             ' Monthly.txt with XML becomes FSOutput\Monthly.xml, and a name
                             ' without a dot just gets the extension added.
-                            If filetype = "PDF" Or filetype = "XML" Or filetype = "XMLDTD" Or _
-                                filetype = "XMLXSL" Or filetype = "DATASET" Or filetype = "EXCEL" Or filetype = "WORD" Then
+                            If UCase(filetype) = "PDF" Or UCase(filetype) = "XML" Or UCase(filetype) = "XMLDTD" Or _
+                                UCase(filetype) = "XMLXSL" Or UCase(filetype) = "DATASET" Or UCase(filetype) = "EXCEL" Or UCase(filetype) = "WORD" Then
                                 If InStrRev(MySAVEAS, ".") > 0 Then
                                     MySAVEAS = Mid(MySAVEAS, 1, InStrRev(MySAVEAS, ".") - 1) & ".xml"
                                 Else
@@ -495,14 +493,16 @@ Partial Module Module1
             If go_on Then
                 ' MoveInput copies the original into the archive folder. The original is deleted
                 ' here only when no select set was given. With a select set it stays until the
-                ' final step, which deletes it only if a layout matched.
-                If MyDelInput = "MoveInput" Then
+                ' final step, which deletes it only if a layout matched and the copy was made.
+                If MyDelInput = "MoveInput" And MyMoveInput = "" Then KeepInput = True
+                If MyDelInput = "MoveInput" And MyMoveInput <> "" Then
                     runfile = Mid(MyInput, InStrRev(MyInput, "\", , CompareMethod.Binary) + 1)
                     FileCopy(MyInput, MyMoveInput & "\" & runfile)
                     If fSelectSet.ToString = "" Then Kill(MyInput)
                 End If
             End If
         Catch ex As Exception
+            KeepInput = True
         End Try
 
         ' For Save_As the target file is created now, holding the text test, and later steps key
@@ -1069,6 +1069,7 @@ Partial Module Module1
             Catch excSyst As Exception
                 ' Any exception from matching, building or exporting ends the conversion and is
                 ' logged under this label. The run then continues with logging and cleanup.
+                KeepInput = True
                 If GenerateLog Then
                     FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
                     PrintLine(12, "Main - Save As 2 PDF")
@@ -1149,12 +1150,12 @@ Partial Module Module1
         End Try
 
         Try
-            ' The Running_ marker for this input name is removed when present, so a later run for
-            ' the same name is not held back by the 60-minute rule.
+            ' The Running_ marker for this input name is removed when present and this run was not
+            ' held back by it, so a later run for the same name is not held back by the 60-minute rule.
             runfile = Mid(MyInput, InStrRev(MyInput, "\", , CompareMethod.Binary) + 1)
             runshow = RootDirectory & "\InputFiles\Running_" & runfile
             Dim existfile As New System.IO.FileInfo(runshow)
-            If existfile.Exists Then
+            If existfile.Exists And Not RunFileDel Then
                 Kill(runshow)
             End If
         Catch excSyst As Exception
@@ -1164,11 +1165,12 @@ Partial Module Module1
         Try
             ' Input deletion and the warning page happen only after a run that passed all guards
             ' and was not blocked by another process's marker. DelInput always deletes the
-            ' original, and with a select set a matched fixed layout also deletes it.
+            ' original, and with a select set a matched fixed layout also deletes it unless its
+            ' conversion or archive copy failed.
             If go_on And Not RunFileDel Then
                 If MyDelInput = "DelInput" Then Kill(MyInput)
                 'delete input file if TXT report
-                If tPivot And TitlePivot = "B" And fSelectSet.ToString <> "" Then
+                If tPivot And TitlePivot = "B" And fSelectSet.ToString <> "" And Not KeepInput Then
                     Kill(MyInput)
                 End If
                 'generate Warning html page
