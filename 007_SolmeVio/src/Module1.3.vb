@@ -41,6 +41,8 @@ Partial Module Module1
             Kill(tmpFileName)
 
         Catch ex As Exception
+            FileClose(5)
+            FileClose(6)
             ' When GenerateLog is False, the error is dropped without any record.
             If GenerateLog = True Then
                 FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
