@@ -51,8 +51,8 @@ Partial Module Module1
             'Create Subreport definition
             Print(15, Space(3) & "<!ELEMENT subreport (")
             ' The trailing comma after heading? is written only when another group follows.
-            ' footer? is written only inside the detail branch, so a footer appears in the model
-            ' only when detail columns exist.
+            ' footer? is written after the detail groups when detail columns exist, and on its
+            ' own otherwise.
             If HaveHeader Then
                 If HaveDetailColumn Or HaveFooter Then
                     Print(15, "heading?,")
@@ -66,6 +66,8 @@ Partial Module Module1
                 Else
                     Print(15, "detail_labels?,detail_values+")
                 End If
+            ElseIf HaveFooter Then
+                Print(15, "footer?")
             End If
             PrintLine(15, ")>")
             'Create Heading section
