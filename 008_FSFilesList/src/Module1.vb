@@ -86,6 +86,8 @@ Module Module1
         '
         Dim dp As String    '  Date Parameter
         '
+        Dim PageOpen As Boolean = False
+        '
         ff = Int(hh * (System.DateTime.Now.Minute + 1) * (System.DateTime.Now.Second + 1) * (Rnd() + 1))
         '
         StartupFile = RootDirectory & "\SetFiles\HtmlPages.xml"
@@ -284,7 +286,7 @@ Module Module1
                     '
                 End If
                 '
-                If dt_statup < dt Then
+                If dt_statup < dt AndAlso ListHTML <> "" Then
                     '
                     Shell(StrMessage, AppWinStyle.MinimizedFocus, True, 100000)
                     '
@@ -295,6 +297,7 @@ Module Module1
                         Dim HtmlContent As String       '  HTML Page Line
                         '
                         FileOpen(5, ListHTML, OpenMode.Output)
+                        PageOpen = True
                         '
                         HtmlContent = "<HTML><HEAD><TITLE> FSI - " & strTitleHTML & "</TITLE></HEAD>"
                         ' This branch runs when the tool left no data file, either because it
@@ -327,6 +330,7 @@ Module Module1
                         PrintLine(5, "</HTML>")
                         '
                         FileClose(5)
+                        PageOpen = False
                         '
                     Else
                         '
@@ -348,6 +352,7 @@ Module Module1
                         Dim HtmlContent As String       '  HTML Page Line
                         '
                         FileOpen(5, ListHTML, OpenMode.Output)
+                        PageOpen = True
                         '
                         HtmlContent = "<HTML><HEAD><TITLE> FSI - " & strTitleHTML & "</TITLE></HEAD>"
                         ' This branch builds the same header as the empty-data branch, then adds
@@ -417,8 +422,9 @@ Module Module1
                         PrintLine(5, "</BODY>")
                         PrintLine(5, "</HTML>")
                         ' The page is closed only after every folder table has been written, so a
-                        ' failure partway leaves a partial page.
+                        ' failure partway leaves an incomplete page, which is then removed.
                         FileClose(5)
+                        PageOpen = False
                         '
                     End If
                 End If
@@ -438,6 +444,14 @@ Module Module1
             End If
             '
         Catch ex1 As Exception
+            '
+            Try
+                FileClose(4, 5)
+                If File.Exists(DirFile) Then Kill(DirFile)
+                If File.Exists(RootDirectory & "\InputFiles\" & DirFileXML) Then Kill(RootDirectory & "\InputFiles\" & DirFileXML)
+                If PageOpen Then Kill(ListHTML)
+            Catch
+            End Try
             '
         End Try
         '
