@@ -357,12 +357,12 @@ Partial Module Module1
                             datafile = outDtXMLvar
                         End If
 
-                        ' Inserts an encoding attribute before every "standalone" in the text.
+                        ' Inserts an encoding attribute before the first "standalone" in the text.
                         ' Example: <?xml version="1.0" standalone="yes"?> with Encoding UTF-8
                         ' becomes <?xml version="1.0" encoding="UTF-8" standalone="yes"?>. Text
                         ' without "standalone" is unchanged.
                         If GetFSISetting("Encoding") <> "" Then
-                            datafile = Replace(datafile, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone")
+                            datafile = Replace(datafile, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone", 1, 1)
                         End If
 
                         Dim F_Table As String
@@ -378,6 +378,7 @@ Partial Module Module1
                         ' binds ? markers by position, so the AddWithValue order must follow the
                         ' SET list and then the WHERE pair; the names given are only labels.
                         ' fs_field6 is read but never stored.
+                        cx = 0
                         Try
                             objCommand1.Parameters.Clear()
                             CodeCode = "UPDATE " & F_Table & " SET [fs_date] = ?, [doc_name] = ?, [doc_nbr] = ?, [addr_code] = ?, [load_type] = ?, "
@@ -405,8 +406,8 @@ Partial Module Module1
                             objCommand1.Parameters.AddWithValue("where_doc_name", save_doc & "")
                             objCommand1.Parameters.AddWithValue("where_doc_nbr", TNBR & "")
                             objCommand1.CommandText = CodeCode
-                            ' cx receives the affected row count, but nothing tests it. The INSERT
-                            ' below runs either way; errors from the UPDATE are logged, and those
+                            ' cx receives the affected row count; the INSERT below runs only when the
+                            ' UPDATE matched no row. Errors from the UPDATE are logged, and those
                             ' from the INSERT end in its empty Catch block.
                             cx = objCommand1.ExecuteNonQuery()
                         Catch ex As Exception
@@ -419,6 +420,7 @@ Partial Module Module1
                             End If
                         End Try
 
+                        If cx = 0 Then
                         Try
                             objCommand1.Parameters.Clear()
                             ' The sixth column is file_dataset for DATASET or file_load for XML.
@@ -447,6 +449,7 @@ Partial Module Module1
                         Catch ex As Exception
 
                         End Try
+                        End If
                     End If
                 Next
                 dsDoc.Dispose()
