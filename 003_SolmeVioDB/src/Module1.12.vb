@@ -203,7 +203,7 @@ Partial Module Module1
                                 subreport_str = doc_str & heading_str & labels_str & details_str & footer_str & doc_end
 
                                 'Look to see if you can get encode to change the selected 
-                                If GetFSISetting("Encoding") <> "" Then subreport_str = Replace(subreport_str, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone")
+                                If GetFSISetting("Encoding") <> "" Then subreport_str = Replace(subreport_str, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone", 1, 1)
 
                                 New_flag = True
                                 ' check_for now carries the finished document text to the save
@@ -220,7 +220,7 @@ Partial Module Module1
                             If Mid(new_record, Docs + 1, 1) = "1" Then
                                 subreport_str = subreport_str & details_str & footer_str & doc_end
 
-                                If GetFSISetting("Encoding") <> "" Then subreport_str = Replace(subreport_str, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone")
+                                If GetFSISetting("Encoding") <> "" Then subreport_str = Replace(subreport_str, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone", 1, 1)
 
                                 New_flag = True
                                 check_for = subreport_str
@@ -319,13 +319,15 @@ Partial Module Module1
                                 ' save_doc and doc_nbr_out for the WHERE clause.
                                 SetDocParameters(RecordSet, CStr(Now), save_doc, doc_nbr_out, doc_addr_code, file_str, doc_field1, doc_field2, doc_field3, doc_field4, doc_field5, save_doc, doc_nbr_out)
                                 Records = RecordSet.ExecuteNonQuery()
+                                If Records = 0 Then
                                 comand_text = "INSERT INTO " & doc_name & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[file_load],[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
 
-                                ' The insert is executed next with the same ten values in the
-                                ' column order of its list.
+                                ' When the update matched no row, the insert runs with the same ten
+                                ' values in the column order of its list.
                                 RecordSet.CommandText = comand_text
                                 SetDocParameters(RecordSet, CStr(Now), save_doc, doc_nbr_out, doc_addr_code, file_str, doc_field1, doc_field2, doc_field3, doc_field4, doc_field5)
                                 Records = RecordSet.ExecuteNonQuery()
+                                End If
 
                             Catch ex As Exception
                                 If GenerateLog Then
@@ -485,11 +487,13 @@ Partial Module Module1
             ' Twelve values: ten for SET, then save_doc and doc_nbr_out for the WHERE clause.
             SetDocParameters(RecordSet, CStr(Now), save_doc, doc_nbr_out, doc_addr_code, doc, doc_field1, doc_field2, doc_field3, doc_field4, doc_field5, save_doc, doc_nbr_out)
             records = RecordSet.ExecuteNonQuery()
+            If records = 0 Then
             comand_text = "INSERT INTO " & doc_name & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[file_load],[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
             RecordSet.CommandText = comand_text
             ' Ten values in the column order of the INSERT list.
             SetDocParameters(RecordSet, CStr(Now), save_doc, doc_nbr_out, doc_addr_code, doc, doc_field1, doc_field2, doc_field3, doc_field4, doc_field5)
             records = RecordSet.ExecuteNonQuery()
+            End If
         Catch ex As Exception
             If GenerateLog Then
                 FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
