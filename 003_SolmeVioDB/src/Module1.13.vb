@@ -61,6 +61,7 @@ Partial Module Module1
             Next
             ds_Line.Clear()
         Catch ex As Exception
+            FileClose(2, 1)
         End Try
     End Sub
 
