@@ -221,7 +221,7 @@ Partial Module Module1
                 End If
 
                 If fisx.Exists Then
-                    Console.WriteLine("Settings File: " & CmdArgs(2) & " " & fSelectSet)
+                    Console.WriteLine("Settings File: " & CmdArgs(2) & " " & CmdArgs(4))
                     Log_settings_file = CmdArgs(2).ToString
                     SetsFile = CmdArgs(2)
                 Else
@@ -239,8 +239,8 @@ Partial Module Module1
                     Console.WriteLine("Output Folder: " & CmdArgs(3))
                     Log_output_folder = CmdArgs(3).ToString
                     FSOutput = CmdArgs(3)
-                    If Mid(FSOutput, 1, Len(FSOutput)) = "\" Then
-                        FSOutput = Mid(FSOutput, 1, Len(FSOutput - 1))
+                    If Mid(FSOutput, Len(FSOutput)) = "\" Then
+                        FSOutput = Mid(FSOutput, 1, Len(FSOutput) - 1)
                     End If
                 Else
                     Console.WriteLine("Can not find Output Directory - " & CmdArgs(3))
@@ -396,7 +396,7 @@ Partial Module Module1
         Try
             ' For MoveInput the original is removed only after the in-use checks pass.
             ' Conversion continues from the working copy.
-            If validate_FSI And Del_Move = "MoveInput" Then
+            If validate_FSI And Del_Move = "MoveInput" And ArchDelim <> "" Then
                 Kill(InFile)
             End If
         Catch ex As Exception
