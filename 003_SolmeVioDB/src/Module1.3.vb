@@ -48,6 +48,7 @@ Partial Module Module1
                 PrintLine(12, ex.Message)
                 FileClose(12)
             End If
+            Throw
         End Try
     End Sub
 
