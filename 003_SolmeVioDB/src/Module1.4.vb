@@ -10,9 +10,9 @@ Partial Module Module1
     Sub CreateXML()
 
         Dim iMaxLines As Short
-        ' iStartDetail ends as the most negative HeaderPivot or HeaderRef offset, and iMaxColUnit
-        ' as the most negative FooterRef offset. Both start at zero and are only ever lowered, so
-        ' neither is ever positive.
+        ' iStartDetail ends as the most negative HeaderPivot, HeaderRef or DetailRowRef offset,
+        ' and iMaxColUnit as the most negative FooterRef offset. Both start at zero and are only
+        ' ever lowered, so neither is ever positive.
         Dim iStartDetail, iMaxColUnit, iMaxRefUnit As Short
         Dim J, iLastLine As Short
         Dim iDrain As Short
@@ -116,10 +116,9 @@ Partial Module Module1
                 ReDim Preserve DetailSelectionTypes(UBound(DetailSelectionTypes) + 1)
                 DetailSelectionTypes(UBound(DetailSelectionTypes)) = ST(J)
                 DetailSectionStatus = True
-                ' ListOfValues is emptied for every DetailPivot entry and refilled only when the
-                ' entry is the first DetailPivot and names a list. The list in force is whatever
-                ' remains after the last DetailPivot entry is processed.
-                ReDim ListOfValues(0)
+                ' ListOfValues is emptied, and refilled when it names a list, only for the first
+                ' DetailPivot entry; later DetailPivot entries leave the list as it is.
+                If UBound(DetailSelectionTypes) = 1 Then ReDim ListOfValues(0)
                 If ST(J).ListName <> "" And UBound(DetailSelectionTypes) = 1 Then
                     CreateListOfValues(ST(J).ListName)
                 End If
@@ -131,6 +130,7 @@ Partial Module Module1
                 If ST(J).RefRows > EndDetail Then
                     EndDetail = ST(J).RefRows
                 End If
+                If ST(J).RefRows < iStartDetail Then iStartDetail = ST(J).RefRows
                 ReDim Preserve DetailRowRefArray(UBound(DetailRowRefArray) + 1)
                 DetailRowRefArray(UBound(DetailRowRefArray)) = ST(J)
             End If
@@ -540,14 +540,15 @@ Partial Module Module1
                     CountPivot = CountPivot + 1
                     Header2 = ""
                     For J = 1 To UBound(FooterRefArray)
+                        FooterRefString(J) = ""
                         CondExist = True
                         If FooterRefArray(J).RefRows > 0 Then
                             CondExist = ArrayRowStatus(SkipPivot, SkipPivot + FooterRefArray(J).RefRows, "FooterPivot")
                         Else
                             CondExist = ArrayRowStatus(SkipPivot + FooterRefArray(J).RefRows, SkipPivot, "FooterPivot")
                         End If
-                        ' FooterRefString is never cleared, so a reference that fails its test
-                        ' keeps the value from the previous footer.
+                        ' FooterRefString is cleared first, so a reference that fails its test is
+                        ' written empty.
                         If CondExist = True And Len(Pro(2, SkipPivot + FooterRefArray(J).RefRows) & DetailSection) >= (FooterRefArray(J).SelCol + FooterRefArray(J).SelLen - 1) Then
                             FooterRefString(J) = Mid(Pro(2, SkipPivot + FooterRefArray(J).RefRows), FooterRefArray(J).SelCol, FooterRefArray(J).SelLen)
                         End If
