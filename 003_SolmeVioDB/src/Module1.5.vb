@@ -40,8 +40,9 @@ Partial Module Module1
                 End If
 
 
-                If ST(i).SelType = "DetalilRowRef" Then
+                If ST(i).SelType = "DetailRowRef" Then
                     HasDetail_lbl = True
+                    HasDetail = True
                 End If
 
                 If ST(i).SelType = "FooterRef" Then
