@@ -134,6 +134,7 @@ Partial Module Module1                                      'Last update: 8/14/2
             End If
             If ST(i).SelType = "DetailRowRef" Then
                 If ST(i).RefRows > MaxDRefRows Then MaxDRefRows = ST(i).RefRows
+                If ST(i).RefRows < MinRefRows Then MinRefRows = ST(i).RefRows
                 ReDim Preserve DH_Arr(UBound(DH_Arr) + 1)
                 DH_Arr(UBound(DH_Arr)) = ST(i)
                 'DH_Arr will ultimately contain detail row-reference
@@ -225,6 +226,7 @@ Partial Module Module1                                      'Last update: 8/14/2
         'above = arbitrary size that will be sufficient
 
         FileOpen(3, filex, OpenMode.Input)
+        Try
 
         ' The working CSV goes to the InputFiles folder, with RndVal keeping its name distinct.
         ' The final copy goes to FSOutput with FileExtend. Both names come from the Title
@@ -549,7 +551,7 @@ Partial Module Module1                                      'Last update: 8/14/2
                                 L_Arr(i) = Replace(L_Arr(i), Chr(34), Chr(34) & Chr(34))
                             End If
                             If InStr(1, L_Arr(i), ",", vbBinaryCompare) _
-                                <> 0 Then
+                                <> 0 Or InStr(1, L_Arr(i), Chr(34), vbBinaryCompare) <> 0 Then
                                 Print(4, Chr(34) & L_Arr(i) & Chr(34) & ",")
                             Else
                                 Print(4, L_Arr(i) & ",")
@@ -736,8 +738,10 @@ Partial Module Module1                                      'Last update: 8/14/2
 
         ' Both the report and the working CSV close here, before the working CSV is reopened as
         ' input below.
+        Finally
         FileClose(3)                      'Close input temp CSV output file.
         FileClose(4)                      'Close output file; write output
+        End Try
 
         TmpFile = RootDirectory & "\InputFiles\tmp" & RndVal
 
