@@ -840,11 +840,11 @@ Partial Module Module1
 							DR_H = HeaderTable.NewRow()
 							DR_H.Item("Header_ID") = Data_Counter
 							For x = 1 To UBound(Source_Type_H) Step 1
-								' Assigning the string converts it to the column type. A value
-								' that cannot convert, such as "abc" in a Double column set by the
-								' type file, raises an exception that ends the run in the Catch
-								' below before anything is written.
-								DR_H(Header_Label(x)) = Source_Type_H(x)
+								' Numeric values are converted to the column's numeric type first, and
+								' assigning the rest converts them to the column type. A value that cannot
+								' convert, such as "abc" in a Double column set by the type file, raises an
+								' exception that ends the run in the Catch below before anything is written.
+								DR_H(Header_Label(x)) = ToColumnValue(HeaderTable.Columns(Header_Label(x)), Source_Type_H(x))
 								' ... Replace null value by nothing, to make the dataset more readable
 								If Header_Type(x) = "" Or Header_Type(x) = "String" Then
 									' Only string columns are blanked; empty numeric and date
@@ -867,7 +867,7 @@ Partial Module Module1
 							' own many detail rows through the shared ID.
 							DR_D.Item("Detail_ID") = Data_Counter
 							For x = 1 To UBound(Source_Type_D) Step 1
-								DR_D(Detail_Label(x)) = Source_Type_D(x)
+								DR_D(Detail_Label(x)) = ToColumnValue(DetailTable.Columns(Detail_Label(x)), Source_Type_D(x))
 								' ... Replace null value by nothing, to make the dataset more readable
 								If Detail_Type(x) = "" Or Detail_Type(x) = "String" Then
 									If IsDBNull(DR_D(Detail_Label(x))) Then
@@ -888,7 +888,7 @@ Partial Module Module1
 							' The loop bound uses Footer_Label, which has the same upper bound as
 							' Source_Type_F after its ReDim.
 							For x = 1 To UBound(Footer_Label) Step 1
-								DR_F(Footer_Label(x)) = Source_Type_F(x)
+								DR_F(Footer_Label(x)) = ToColumnValue(FooterTable.Columns(Footer_Label(x)), Source_Type_F(x))
 								' ... Replace null value by nothing, to make the dataset more readable
 								If Footer_Type(x) = "" Or Footer_Type(x) = "String" Then
 									If IsDBNull(DR_F(Footer_Label(x))) Then
@@ -995,4 +995,11 @@ Partial Module Module1
 		End Try
 
 	End Sub
+
+	Private Function ToColumnValue(ByVal Column As DataColumn, ByVal Value As String) As Object
+		If Value Is Nothing OrElse Not IsNumeric(Value) Then Return Value
+		If Column.DataType Is GetType(System.Int64) Then Return CLng(Value)
+		If Column.DataType Is GetType(System.Double) Then Return CDbl(Value)
+		Return Value
+	End Function
 End Module
