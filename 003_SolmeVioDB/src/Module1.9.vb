@@ -229,6 +229,7 @@ Partial Module Module1
                 PrintLine(12, ex.Message)
                 FileClose(12)
             End If
+            Throw
         End Try
 
     End Sub
@@ -366,6 +367,7 @@ Partial Module Module1
                 PrintLine(12, ex.Message)
                 FileClose(12)
             End If
+            Throw
         End Try
 
     End Sub
