@@ -75,9 +75,9 @@ Public Class SolmeVioDBTests
 
     ''' <summary>
     ''' Writes the report (last written an hour ago, so the in-use wait is skipped) and its
-    ''' settings; the heading values get the labels given.
+    ''' settings; the heading values get the labels given, the DetailPivot the row span given.
     ''' </summary>
-    Private Shared Sub Files(ByVal customerLabel As String, ByVal invoiceLabel As String)
+    Private Shared Sub Files(ByVal customerLabel As String, ByVal invoiceLabel As String, Optional ByVal detailRows As String = "0")
         File.WriteAllText(Root & "/in/sales.txt", Report)
         File.SetLastWriteTime(Root & "/in/sales.txt", Now.AddHours(-1))
         Dim t As DataTable = SettingsTable()
@@ -86,7 +86,7 @@ Public Class SolmeVioDBTests
         t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
         t.Rows.Add(key, "", "HeaderRef", "", "2", "11", "20", "0", customerLabel, "", "", "0", "1")
         t.Rows.Add(key, "", "HeaderRef", "", "3", "11", "10", "0", invoiceLabel, "", "", "1", "2")
-        t.Rows.Add(key, "", "DetailPivot", ".", "6", "44", "1", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "DetailPivot", ".", "6", "44", "1", "0", "", "", "", detailRows, "0")
         t.Rows.Add(key, "", "DetailColumn", "", "6", "1", "10", "0", "Item", "", "", "0", "3")
         t.Rows.Add(key, "", "DetailColumn", "", "6", "11", "20", "0", "Description", "", "", "0", "4")
         t.Rows.Add(key, "", "DetailColumn", "", "6", "31", "5", "0", "Qty", "", "", "0", "5")
@@ -139,6 +139,26 @@ Public Class SolmeVioDBTests
         Assert.Equal({"INV-7", "ACME LTD", "DATASET"}, {r("doc_nbr"), r("addr_code"), r("load_type")})
         Assert.Contains("Gadget", CStr(r("file_dataset")))
         Assert.Equal(0, Rows("SELECT * FROM fileslist").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DatasetConversionRunTwiceKeepsOneDocumentRow()
+        Files("addr_code", "doc_nbr")
+        Convert(Args("DATASET", "FSI_DB"))
+        Files("addr_code", "doc_nbr")
+        Convert(Args("DATASET", "FSI_DB"))
+
+        Assert.Equal(1, Rows("SELECT doc_nbr FROM fsidoc").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CsvConversionReadsWholeReportWhenDetailSpansTenRows()
+        Files("Customer", "Invoice", "10")
+        Convert(Args("CSV", "FSI_DB"))
+
+        Dim dt As DataTable = Rows("SELECT outfileload FROM fileslist")
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Contains("Gadget", CStr(dt.Rows(0)("outfileload")))
     End Sub
 
     <Fact>
