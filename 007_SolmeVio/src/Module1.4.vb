@@ -86,10 +86,10 @@ Partial Module Module1
                 ReDim Preserve BloDet(UBound(BloDet) + 1)
                 BloDet(UBound(BloDet)) = ST(I)
                 W_DetFlg = True
-                ' ListOfValues is reset for each DetailPivot. CreateListOfValues is called only
+                ' ListOfValues is reset at the first DetailPivot only. CreateListOfValues is called only
                 ' while handling the first DetailPivot that has a ListName. A non-empty list
                 ' switches detail matching from fixed text to a value lookup.
-                ReDim ListOfValues(0)
+                If UBound(BloDet) = 1 Then ReDim ListOfValues(0)
                 If ST(I).ListName <> "" And UBound(BloDet) = 1 Then
                     CreateListOfValues(ST(I).ListName)
                 End If
@@ -102,6 +102,7 @@ Partial Module Module1
                 If ST(I).RefRows > F_NomDet Then
                     F_NomDet = ST(I).RefRows
                 End If
+                If ST(I).RefRows < File_Tit Then File_Tit = ST(I).RefRows
                 ReDim Preserve BloRow(UBound(BloRow) + 1)
                 BloRow(UBound(BloRow)) = ST(I)
             End If
@@ -209,6 +210,7 @@ Partial Module Module1
         ' File 3 is the report text being converted and file 5 the temporary XML. Both stay open
         ' until the whole input has been read.
         FileOpen(3, filex, OpenMode.Input)
+        Try
 
         ' The Title selection's text and label, passed through CleanFileName, give one base name.
         ' It is used for the temporary file under InputFiles (suffixed with RndVal), the final
@@ -588,6 +590,7 @@ Partial Module Module1
                     Dim W_CtrLig As String = ""
 
                     For I = 1 To UBound(BloFoot)
+                        F_FooTot(I) = ""
                         W_RowOK = True
                         If BloFoot(I).RefRows > 0 Then  'Lignes sont en dessous du FooterPivot
                             W_RowOK = ArrayRowStatus(U_FooTit, U_FooTit + BloFoot(I).RefRows, "FooterPivot")
@@ -648,8 +651,10 @@ Partial Module Module1
 
         PrintLine(5, "</report>")
 
-        FileClose(3)
-        FileClose(5)
+        Finally
+            FileClose(3)
+            FileClose(5)
+        End Try
 
         ' The temporary file is copied to its final path and then deleted. If the copy throws, the
         ' delete is skipped and the temporary file remains. Failures are logged with the routine
