@@ -94,8 +94,8 @@ Partial Module Module1
                 ReDim Preserve CloumeSelSt(UBound(CloumeSelSt) + 1)
                 CloumeSelSt(UBound(CloumeSelSt)) = ST(Galil)
                 KotrtM = True
-                ReDim ListOfValues(0)
-                ' ListOfValues is reset for every DetailPivot entry, but only the first
+                If UBound(CloumeSelSt) = 1 Then ReDim ListOfValues(0)
+                ' ListOfValues is reset at the first DetailPivot entry, but only the first
                 ' DetailPivot entry with a ListName fills it.
                 If ST(Galil).ListName <> "" And UBound(CloumeSelSt) = 1 Then
                     CreateListOfValues(ST(Galil).ListName)
@@ -108,6 +108,7 @@ Partial Module Module1
             If ST(Galil).SelType = "DetailRowRef" Then
 
                 If ST(Galil).RefRows > DetailMaxRef Then DetailMaxRef = ST(Galil).RefRows
+                If ST(Galil).RefRows < RefHeadMinRef Then RefHeadMinRef = ST(Galil).RefRows
                 ReDim Preserve ReffFooterHeder(UBound(ReffFooterHeder) + 1)
                 ReffFooterHeder(UBound(ReffFooterHeder)) = ST(Galil)
             End If
@@ -191,6 +192,7 @@ Partial Module Module1
 		' Channel 3 is the report being read and channel 4 is the working CSV. Both stay open
 		' until the main loop ends.
 		FileOpen(3, filex, OpenMode.Input)
+		Try
 
 		' The working copy is written under InputFiles with the RndVal suffix. The final name in
 		' FSOutput reuses the same cleaned title text and label with FileExtend.
@@ -504,7 +506,7 @@ Partial Module Module1
                 End If
                 ' At a footer row, the referenced footer values are extracted and CSV-quoted into
                 ' FooterToPrintBefor. A footer row that fails the span or length test contributes
-                ' nothing for that reference.
+                ' an empty field for that reference.
                 If Pro(1, LenSum) = "FooterPivot" And UBound(RefFooterSelSt) >= 1 Then
                     FooterToPrintBefor = ""
                     For Galil = 1 To UBound(RefFooterSelSt)
@@ -518,9 +520,7 @@ Partial Module Module1
                             FooterTitle(Galil) = Mid(Pro(2, LenSum + RefFooterSelSt(Galil).RefRows), RefFooterSelSt(Galil).SelCol, RefFooterSelSt(Galil).SelLen)
 
                             RefHed = Trim(FooterTitle(Galil))
-                            If InStr(1, FooterTitle(Galil), ",") > 0 Then
-                                If IsDate(RefHed) = False And IsNumeric(RefHed) = True And Left(RefHed, 1) = "0" And Mid(RefHed, 2, 1) <> "," And Mid(RefHed, 2, 1) <> "." And LeadOn = "yes" Then RefHed = "'" & RefHed
-                            End If
+                            If IsDate(RefHed) = False And IsNumeric(RefHed) = True And Left(RefHed, 1) = "0" And Mid(RefHed, 2, 1) <> "," And Mid(RefHed, 2, 1) <> "." And Trim(RefHed) <> "0" And LeadOn = "yes" Then RefHed = "'" & RefHed
                             If InStr(1, RefHed, Chr(34)) > 0 Then
                                 RefHed = Replace(RefHed, Chr(34), Chr(34) & Chr(34))
                             End If
@@ -529,6 +529,8 @@ Partial Module Module1
                             Else
                                 FooterToPrintBefor = FooterToPrintBefor & RefHed & ","
                             End If
+                        Else
+                            FooterToPrintBefor = FooterToPrintBefor & ","
                         End If
                     Next Galil
                 End If
@@ -608,11 +610,13 @@ Partial Module Module1
             End If
         Loop Until EOF(3)
 
+        Finally
         FileClose(3)
 		FileClose(4)
+		End Try
         ' Each line of the working CSV is copied to a temporary file under InputFiles without its
         ' final comma, and the result is copied back over the working CSV.
-        Dim RootDirectorProvi As String = RootDirectory & "\InputFiles\tmp & & RndVal"
+        Dim RootDirectorProvi As String = RootDirectory & "\InputFiles\tmp" & RndVal
 		FileOpen(6, RootDirectorProvi, OpenMode.Output)
 		FileOpen(9, CSVFileOutput, OpenMode.Input)
 		Do Until EOF(9)
