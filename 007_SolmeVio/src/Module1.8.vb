@@ -411,10 +411,8 @@ Partial Module Module1
                             Next
                         End If
 
-                        ' The footer uses the same inference with two differences. The slash/date
-                        ' step sits inside the numeric branch, so it runs only for values
-                        ' IsNumeric accepts. A final check then forces String for any value that
-                        ' is neither numeric nor a date.
+                        ' The footer uses the same inference, with a final check that forces String
+                        ' for any value that is neither numeric nor a date.
                         If rx.Name = "footer" Then
                             Li_s = "none"
                             For i = 1 To UBound(Footer_Labels)
@@ -454,6 +452,7 @@ Partial Module Module1
                                             Footer_Types(i) = "String"
                                         End If
                                     End If
+                                End If
                                     If InStr(Footer_Values(i), "/") <> 0 Then
                                         If IsDate(Footer_Values(i)) Then
                                             If Footer_Types(i) = "" Then
@@ -465,7 +464,6 @@ Partial Module Module1
                                             End If
                                         End If
                                     End If
-                                End If
                                 If Not IsNumeric(Footer_Values(i)) And Not IsDate(Footer_Values(i)) Then
                                     Footer_Types(i) = "String"
                                 End If
@@ -677,13 +675,13 @@ Partial Module Module1
                     Case XmlNodeType.EndElement
                         If rx.Name = "heading" Then
                             Li_s = "none"
-                            ' Values are assigned as strings and the typed column converts them. A
-                            ' value that cannot be converted raises an error, which ends the whole
-                            ' run through the outer Catch.
+                            ' Numeric values are converted to the column's numeric type first, and the
+                            ' typed column converts the rest. A value that cannot be converted raises
+                            ' an error, which ends the whole run through the outer Catch.
                             Hdr_Row = Header_Table.NewRow
                             Hdr_Row.Item("Header_ID") = Id_Tabella
                             For i = 1 To UBound(Selected_Values)
-                                Hdr_Row.Item(Selected_Labels(i)) = Selected_Values(i)
+                                Hdr_Row.Item(Selected_Labels(i)) = ToColumnValue(Header_Table.Columns(Selected_Labels(i)), Selected_Values(i))
                             Next
                             Header_Table.Rows.Add(Hdr_Row)
                         End If
@@ -695,7 +693,7 @@ Partial Module Module1
                             Det_Row = Detail_Table.NewRow
                             Det_Row.Item("Detail_ID") = Id_Tabella
                             For i = 1 To UBound(Detail_Values)
-                                Det_Row.Item(Detail_Labels(i)) = Detail_Values(i)
+                                Det_Row.Item(Detail_Labels(i)) = ToColumnValue(Detail_Table.Columns(Detail_Labels(i)), Detail_Values(i))
                             Next
                             Detail_Table.Rows.Add(Det_Row)
                         End If
@@ -707,7 +705,7 @@ Partial Module Module1
                             Fot_Row = Footer_Table.NewRow
                             Fot_Row.Item("Footer_ID") = Id_Tabella
                             For i = 1 To UBound(Footer_Labels)
-                                Fot_Row.Item(Footer_Labels(i)) = Footer_Values(i)
+                                Fot_Row.Item(Footer_Labels(i)) = ToColumnValue(Footer_Table.Columns(Footer_Labels(i)), Footer_Values(i))
                             Next
                             Footer_Table.Rows.Add(Fot_Row)
                         End If
@@ -767,10 +765,10 @@ Partial Module Module1
                 Loop Until EOF(3)
                 FileClose(3)
 
-                ' Replace works on the whole text, so every occurrence of "standalone" gets the
+                ' Only the first occurrence of "standalone", the one in the declaration, gets the
                 ' attribute placed in front of it. Where the word does not occur, the file is left
                 ' unchanged.
-                File_Srt = Replace(File_Srt, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone")
+                File_Srt = Replace(File_Srt, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone", 1, 1)
 
                 FileOpen(4, DataSetOutput_Fin, OpenMode.Output)
                 ' PrintLine writes the whole string and then adds one more line end.
@@ -797,5 +795,12 @@ Partial Module Module1
             If Not rx Is Nothing Then rx.Close()
         End Try
     End Sub
+
+    Private Function ToColumnValue(ByVal Column As DataColumn, ByVal Value As String) As Object
+        If Value Is Nothing OrElse Not IsNumeric(Value) Then Return Value
+        If Column.DataType Is GetType(System.Int64) Then Return CLng(Value)
+        If Column.DataType Is GetType(System.Double) Then Return CDbl(Value)
+        Return Value
+    End Function
 
 End Module
