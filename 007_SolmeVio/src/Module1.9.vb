@@ -174,6 +174,7 @@ Partial Module Module1
         Next I
 
         FileOpen(3, filex, OpenMode.Input)
+        Try
         ' Rows go to a work file named with RndVal, which is later copied to the final name
         ' carrying FileExtend.
         CSVFileOutput = CStr(RootDirectory & "\InputFiles\" & CleanFileName("Delimited_" & STV(1).selLabel) & RndVal & ".csv")
@@ -219,7 +220,7 @@ Partial Module Module1
                     ' Values containing a comma are wrapped in double quotes so the comma is not
                     ' read as a separator.
                     If InStr(1, CLbl(I), ",") > 0 Then
-                        CLbl(I) = TQ & CLbl(I) & TQ
+                        CLbl(I) = TQ & If(STV(1).ListName = ",", CLbl(I), Replace(CLbl(I), TQ, TQ & TQ)) & TQ
                     End If
 
                 Next I
@@ -233,12 +234,14 @@ Partial Module Module1
             End If
         Loop Until EOF(3)
 
+        Finally
         FileClose(4)
         FileClose(3)
+        End Try
 
         ' The work file is deleted only after a successful copy. If the copy fails, the file stays
         ' in the work folder, and when GenerateLog is set the method name, time and error message
-        ' are appended to LogRuntime.
+        ' are appended to LogRuntime, and the error is passed on to the caller.
         Try
             FileCopy(CSVFileOutput, CSVFileOutput_Fin)
             Kill(CSVFileOutput)
@@ -252,6 +255,7 @@ Partial Module Module1
                 PrintLine(12, EX.Message)
                 FileClose(12)
             End If
+            Throw
         End Try
 
     End Sub
@@ -328,6 +332,7 @@ Partial Module Module1
         DataSetOutput_Fin = FSOutput & "\" & "DataSet_" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & FileExtend & ".xml"
 
         FileOpen(5, XMLFileOutput, OpenMode.Output)
+        Try
         PrintLine(5, "<?xml version=" & TQ & "1.0" & TQ & "?>")
         ' A filetype of XMLDTD adds a DOCTYPE naming a .dtd after the report, and XMLXSL adds a
         ' stylesheet reference under XSLTPath; any other value adds neither.
@@ -405,8 +410,10 @@ Partial Module Module1
 
         PrintLine(5, Space(5) & "</subreport>")
         PrintLine(5, "</report>")
+        Finally
         FileClose(3)
         FileClose(5)
+        End Try
 
 
         ' The copy and cleanup work as in CreateCSV; a failed copy leaves the work XML in place
@@ -424,6 +431,7 @@ Partial Module Module1
                 PrintLine(12, EX.Message)
                 FileClose(12)
             End If
+            Throw
         End Try
 
     End Sub
