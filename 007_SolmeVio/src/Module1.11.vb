@@ -303,7 +303,7 @@ Partial Module Module1
                         FileClose(3)
                         Kill(newCustomersFilename)
                         If Not GetFSISetting("Encoding") = "" Then
-                            FInterim_Src = Replace(FInterim_Src, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone")
+                            FInterim_Src = Replace(FInterim_Src, "standalone", "encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " standalone", 1, 1)
                         End If
 
                         New_RndVal = RootDirectory & "\InputFiles\tmpdataset" & RndVal & ".xml"
@@ -372,6 +372,7 @@ Partial Module Module1
                 PrintLine(12, ex.Message)
                 FileClose(12)
             End If
+            Throw
         Finally
             cr.Close()
             cr.Dispose()
