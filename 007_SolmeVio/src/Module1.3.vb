@@ -43,7 +43,7 @@ Partial Module Module1
         Catch ex As Exception
             FileClose(5)
             FileClose(6)
-            ' When GenerateLog is False, the error is dropped without any record.
+            ' The error is logged only when GenerateLog is set, then passed on to the caller.
             If GenerateLog = True Then
                 FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
                 PrintLine(12, "Read Unix")
@@ -53,6 +53,7 @@ Partial Module Module1
 
                 FileClose(12)
             End If
+            Throw
         End Try
 
     End Sub
