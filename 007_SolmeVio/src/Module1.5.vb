@@ -31,8 +31,9 @@ Partial Module Module1
                 If ST(I).SelType = "DetailColumn" Then
                     HaveDetailColumn = True
                 End If
-                If ST(I).SelType = "DetalilRowRef" Then
+                If ST(I).SelType = "DetailRowRef" Then
                     HaveDetalilRowRef = True
+                    HaveDetailColumn = True
 
                 End If
                 If ST(I).SelType = "FooterRef" Then
