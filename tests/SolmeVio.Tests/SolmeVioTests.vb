@@ -280,4 +280,55 @@ Public Class ConversionTests
         Assert.Contains("<Region>NORTH</Region>", File.ReadAllText(f & "/out/SALES REPORT Sales.xml"))
         Assert.Equal({"Region,Item", "NORTH,A100"}, File.ReadAllLines(f & "/out/SALES REPORT Sales.csv"))
     End Sub
+    <Fact>
+    Public Sub MoveInputWithoutAnArchiveFolderKeepsTheInput()
+        Dim f As String = Folder("noarchive")
+        Dim input As String = SalesReport(f)
+        Try
+            Convert(False, "CSV", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "", "", "", "MoveInput")
+            Assert.True(File.Exists(input))
+            Assert.Equal({"SALES REPORT Sales.csv"}, Names(f & "/out"))
+        Finally
+            If File.Exists("/sv007_sales.txt") Then File.Delete("/sv007_sales.txt")
+        End Try
+    End Sub
+    <Fact>
+    Public Sub ARunHeldBackByAFreshMarkerLeavesTheMarker()
+        Dim f As String = Folder("marker")
+        Dim input As String = SalesReport(f)
+        Dim marker As String = Root & "/InputFiles/Running_sv007_sales.txt"
+        File.WriteAllText(marker, "Created: " & Now)
+        Try
+            Convert(False, "XML", Win(input), Win(f & "/sales_settings.xml"), Win(f & "/out"), "")
+            Assert.Empty(Directory.GetFiles(f & "/out"))
+            Assert.True(File.Exists(marker))
+        Finally
+            File.Delete(marker)
+        End Try
+    End Sub
+    <Fact>
+    Public Sub FooterReferenceThatFailsOnALaterFooterIsLeftEmpty()
+        Dim f As String = Folder("footnote")
+        Dim input As String = SalesReport(f)
+        File.WriteAllText(input, "SALES REPORT" & vbCrLf & "Customer: ACME LTD" & vbCrLf & "A100".PadRight(42) & "0.50" & vbCrLf & "NOTE ALPHA" & vbCrLf &
+                          "TOTAL     0.50" & vbCrLf & "Customer: BETA INC" & vbCrLf & "B200".PadRight(42) & "5.25" & vbCrLf & "TOTAL     5.25" & vbCrLf)
+        Dim t As DataTable = SettingsTable()
+        Dim key As String = "SALES REPORT"
+        t.Rows.Add(key, "", "Title", key, "1", "1", "12", "0", "Sales", "", "", "0", "0")
+        t.Rows.Add(key, "", "HeaderPivot", "Customer:", "2", "1", "9", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "HeaderRef", "", "2", "11", "20", "0", "Customer", "", "", "0", "1")
+        t.Rows.Add(key, "", "DetailPivot", ".", "3", "44", "1", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "DetailColumn", "", "3", "1", "10", "0", "Item", "", "", "0", "2")
+        t.Rows.Add(key, "", "FooterPivot", "TOTAL", "5", "1", "5", "0", "", "", "", "0", "0")
+        t.Rows.Add(key, "", "FooterRef", "", "4", "1", "10", "0", "Note", "", "", "-1", "3")
+        t.Rows.Add(key, "", "FooterRef", "", "5", "11", "4", "0", "Total", "", "", "0", "4")
+        t.DataSet.WriteXml(f & "/note_settings.xml")
+        For Each ty As String In {"XML", "CSV"}
+            Convert(False, ty, Win(input), Win(f & "/note_settings.xml"), Win(f & "/out"), "")
+        Next
+        Dim ds As New DataSet
+        ds.ReadXml(f & "/out/SALES REPORT Sales.xml")
+        Assert.Equal({"NOTE ALPHA", ""}, ds.Tables("footer").Rows.Cast(Of DataRow).Select(Function(r) r("Note").ToString()).ToArray())
+        Assert.Equal({"Customer,Item,Note,Total", "ACME LTD,A100,NOTE ALPHA,0.50", "BETA INC,B200,,5.25"}, File.ReadAllLines(f & "/out/SALES REPORT Sales.csv"))
+    End Sub
 End Class
