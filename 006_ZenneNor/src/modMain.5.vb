@@ -105,10 +105,8 @@ Partial Module modMain
                 ReDim Preserve DetailPivot(UBound(DetailPivot) + 1)
                 DetailPivot(UBound(DetailPivot)) = ST(J)
                 IsPivotPresent = True
-                ' ListOfValues is emptied for every DetailPivot, and only the first DetailPivot
-                ' loads a list, so with several DetailPivot selections a later one empties any
-                ' list loaded earlier.
-                ReDim ListOfValues(0)
+                ' ListOfValues is reset and filled from a list only for the first DetailPivot.
+                If UBound(DetailPivot) = 1 Then ReDim ListOfValues(0)
                 If ST(J).ListName <> "" And UBound(DetailPivot) = 1 Then
                     CreateListOfValues(ST(J).ListName)
                 End If
@@ -623,7 +621,7 @@ Partial Module modMain
                 End If
                 ' At a footer line, each FooterRef value is read relative to it with the same
                 ' range check as headings, using FooterPivot as the type, and appended in OrdNbr
-                ' order. A FooterRef that fails its checks adds nothing, not even an empty field.
+                ' order. A FooterRef that fails its checks adds an empty field.
                 If StrComp(Pro(1, CalculatedRowCount), "FooterPivot") = 0 And UBound(SectionEndTotal) >= 1 Then
                     SectionEndTotalDescription = ""
                     For J = 1 To UBound(SectionEndTotal)
@@ -636,9 +634,7 @@ Partial Module modMain
                         If SectionFlag And Len(Pro(2, CalculatedRowCount + SectionEndTotal(J).RefRows) & Space50) >= (SectionEndTotal(J).SelCol + SectionEndTotal(J).SelLen) - 1 Then
                             SectionTotal(J) = Mid(Pro(2, CalculatedRowCount + SectionEndTotal(J).RefRows), SectionEndTotal(J).SelCol, SectionEndTotal(J).SelLen)
                             CellValue = Trim(SectionTotal(J))
-                            ' Unlike the other columns, a footer value gets the apostrophe only
-                            ' when its raw text contains a comma, and a lone "0" is not excluded.
-                            If InStr(1, SectionTotal(J), ",") > 0 AndAlso (Not IsDate(CellValue) And IsNumeric(CellValue) And StrComp(Microsoft.VisualBasic.Left(CellValue, 1), "0") = 0 And Not StrComp(VB.Mid(CellValue, 2, 1), ",") = 0 And Not StrComp(VB.Mid(CellValue, 2, 1), ".") = 0 And StrComp(LeadingZeroes, "yes") = 0) Then
+                            If Not IsDate(CellValue) And IsNumeric(CellValue) And StrComp(Microsoft.VisualBasic.Left(CellValue, 1), "0") = 0 And Not StrComp(VB.Mid(CellValue, 2, 1), ",") = 0 And Not StrComp(VB.Mid(CellValue, 2, 1), ".") = 0 And Not StrComp(Trim(CellValue), "0") = 0 And StrComp(LeadingZeroes, "yes") = 0 Then
                                 CellValue = "'" & CellValue
                             End If
                             If InStr(1, CellValue, """") > 0 Then
@@ -649,6 +645,8 @@ Partial Module modMain
                             Else
                                 SectionEndTotalDescription = SectionEndTotalDescription & CellValue & ","
                             End If
+                        Else
+                            SectionEndTotalDescription = SectionEndTotalDescription & ","
                         End If
                     Next J
                 End If
