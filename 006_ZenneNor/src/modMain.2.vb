@@ -47,8 +47,8 @@ Partial Module modMain
         'For Header Pivot
         Dim OnePivot As Boolean
         Dim HPivot As SelSt
-        ' Starts at 0 and only decreases, so it holds the most negative header offset, or 0 when
-        ' no header selection looks back.
+        ' Starts at 0 and only decreases, so it holds the most negative header or detail row
+        ' offset, or 0 when no such selection looks back.
         Dim NbHeader As Short = 0
         Dim HeadPivot As Boolean
         Dim HeaderOk As Boolean
@@ -136,6 +136,7 @@ Partial Module modMain
                 If ST(J1).RefRows > DelDet Then
                     DelDet = ST(J1).RefRows
                 End If
+                If ST(J1).RefRows < NbHeader Then NbHeader = ST(J1).RefRows
                 ReDim Preserve DetRfSt(UBound(DetRfSt) + 1)
                 DetRfSt(UBound(DetRfSt)) = ST(J1)
             End If
