@@ -67,6 +67,7 @@ Partial Module modMain
         Next i
 
         FileOpen(3, filex, OpenMode.Input)
+        Try
 
         ExcelFileOutput = RootDirectory & "\ExcelOutput\" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & ".csv"
         CsvFile = Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & ".csv"
@@ -126,8 +127,8 @@ Partial Module modMain
                     'Essentially the file is shown to have more commas than it should when it sees a comma inside strings.
                     'Attempting to fix this with updating the oem.dll in fractalnt.dll produced no result.
                     'Microsoft had confirmed the reasons behind this bug in VB6 and C++.
-                    'The only solution is to place any cell that has commas inside quotes "".
-                    If InStr(1, RowData(i), ",") > 0 Then
+                    'The only solution is to place any cell that has commas or quotes inside quotes "".
+                    If InStr(1, RowData(i), ",") > 0 Or InStr(1, RowData(i), Chr(34)) > 0 Then
                         RowData(i) = Chr(34) & RowData(i) & Chr(34)
                     End If
                 Next i
@@ -141,8 +142,10 @@ Partial Module modMain
                 PrintLine(4, HeaderRow)
             End If
         Loop Until EOF(3)
+        Finally
         FileClose(4)
         FileClose(3)
+        End Try
 
     End Sub
     ''' <summary>
@@ -220,6 +223,7 @@ Partial Module modMain
         XMLFileOutput = RootDirectory & "\XMLOutput\" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & ".xml"
         ' XML is written through file number 5, while the source is read through number 3.
         FileOpen(5, XMLFileOutput, OpenMode.Output)
+        Try
 
         HTMLFileOutput = RootDirectory & "\HTMLOutput\" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & ".html"
 
@@ -307,8 +311,10 @@ Partial Module modMain
         Loop Until EOF(3)
         PrintLine(5, Space(5) & "</subreport>")
         PrintLine(5, "</report>")
+        Finally
         FileClose(3)
         FileClose(5)
+        End Try
 
     End Sub
     ''' <summary>
@@ -372,6 +378,7 @@ Partial Module modMain
 
         'This is the correct syntax
         FileOpen(10, dtd_file, OpenMode.Output)
+        Try
         'Generic Standard DTD
         PrintLine(10, "<!ELEMENT report (subreport+)>")
         ' detail_labels is declared optional and detail_values as one or more, matching one label
@@ -408,7 +415,9 @@ Partial Module modMain
             PrintLine(10, Space(9) & "<!ELEMENT " & BlankOff(DHead(x)) & " (#PCDATA)>")
             PrintLine(10, Space(9) & "<!ATTLIST " & BlankOff(DHead(x)) & " id ID #IMPLIED>")
         Next x
+        Finally
         FileClose(10)
+        End Try
 
     End Sub
 End Module
