@@ -406,11 +406,8 @@ Partial Module modMain
                                 End If
                             Next iList1
                         End If
-                        ' Footer records use the same rules, with two differences. The date test
-                        ' here sits inside the numeric branch, which a date never enters. The
-                        ' final check only rules out values that are neither numbers nor dates. As
-                        ' a result, a footer column of dates stays "" and becomes String below,
-                        ' unless the type file says Date.
+                        ' Footer records use the same rules, with a repeated final check that rules
+                        ' out values that are neither numbers nor dates.
                         If xmlTxtReader.Name = "footer" Then
                             strHead = "none"
                             For iList1 = 1 To UBound(strFootList)
@@ -456,14 +453,14 @@ Partial Module modMain
                                                 strFootVartype(iList1) = "String"
                                             End If
                                         End If
-                                        If InStr(arrFoot(iList1), "/") <> 0 Then
-                                            If IsDate(arrFoot(iList1)) = True Then
-                                                If strFootVartype(iList1) = "" Then
-                                                    strFootVartype(iList1) = "Date"
-                                                ElseIf strFootVartype(iList1) <> "Date" Then
-                                                    strFootVartype(iList1) = "String"
-                                                End If
-                                            End If
+                                    End If
+                                End If
+                                If InStr(arrFoot(iList1), "/") <> 0 Then
+                                    If IsDate(arrFoot(iList1)) = True Then
+                                        If strFootVartype(iList1) = "" Then
+                                            strFootVartype(iList1) = "Date"
+                                        ElseIf strFootVartype(iList1) <> "Date" Then
+                                            strFootVartype(iList1) = "String"
                                         End If
                                     End If
                                 End If
@@ -658,12 +655,13 @@ Partial Module modMain
                     Case XmlNodeType.EndElement
                         If xmlTxtReader.Name = "heading" Then
                             strHead = "none"
-                            ' Assigning the text converts it to the column's type. A value that
-                            ' does not convert throws, and the whole run ends in the outer Catch.
+                            ' Numeric text is converted to the column's numeric type first and
+                            ' the row converts the rest to the column's type. A value that does
+                            ' not convert throws, and the whole run ends in the outer Catch.
                             rowDetail = tblHeaderTable.NewRow()
                             rowDetail("Header_ID") = iDCount
                             For iList1 = 1 To UBound(arrHead)
-                                rowDetail(strHeadList(iList1)) = arrHead(iList1)
+                                rowDetail(strHeadList(iList1)) = ToColumnValue(tblHeaderTable.Columns(strHeadList(iList1)), arrHead(iList1))
                                 ' A missing field assigned as Nothing is stored as DBNull. String
                                 ' columns get "" instead, so WriteXml, which skips null columns,
                                 ' still writes the element. Typed columns keep DBNull, and their
@@ -682,7 +680,7 @@ Partial Module modMain
                             rowDetail("Detail_ID") = iDCount
 
                             For iList1 = 1 To UBound(arrDetail)
-                                rowDetail(strDetailList(iList1)) = arrDetail(iList1)
+                                rowDetail(strDetailList(iList1)) = ToColumnValue(tblDetailTable.Columns(strDetailList(iList1)), arrDetail(iList1))
                                 If strDetailVarType(iList1) = "" Or strDetailVarType(iList1) = "String" Then
                                     If IsDBNull(rowDetail(strDetailList(iList1))) Then rowDetail(strDetailList(iList1)) = ""
                                 End If
@@ -697,7 +695,7 @@ Partial Module modMain
                             ' Footer rows are filled the same way, one per footer element, under
                             ' the current heading's ID.
                             For iList1 = 1 To UBound(strFootList)
-                                rowFooter(strFootList(iList1)) = arrFoot(iList1)
+                                rowFooter(strFootList(iList1)) = ToColumnValue(tblFooterTable.Columns(strFootList(iList1)), arrFoot(iList1))
                                 If strFootVartype(iList1) = "" Or strFootVartype(iList1) = "String" Then
                                     If IsDBNull(rowFooter(strFootList(iList1))) Then rowFooter(strFootList(iList1)) = ""
                                 End If
@@ -890,7 +888,7 @@ Partial Module modMain
             ' When an Encoding setting exists, the file is read back whole and the setting's value
             ' is inserted before "standalone" in the XML declaration that WriteXml produced. For
             ' example, ISO-8859-1 gives encoding="ISO-8859-1" standalone="yes". Replace changes
-            ' every occurrence of the word in the file, not only the one in the declaration.
+            ' only the first occurrence of the word, the one in the declaration.
             If GetFSISetting("Encoding") <> "" Then
                 Dim readBackS As String = ""
                 Dim sInput As String
@@ -904,7 +902,7 @@ Partial Module modMain
                 Loop Until EOF(3)
                 FileClose(3)
 
-                readBackS = Replace(readBackS, "standalone", ("encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " " & "standalone"))
+                readBackS = Replace(readBackS, "standalone", ("encoding=" & Chr(34) & GetFSISetting("Encoding") & Chr(34) & " " & "standalone"), 1, 1)
 
                 FileOpen(4, DatasetFileOutput, OpenMode.Output)
 
@@ -924,4 +922,11 @@ Partial Module modMain
             If Not xmlTxtReader Is Nothing Then xmlTxtReader.Close()
         End Try
     End Sub
+
+    Private Function ToColumnValue(ByVal Column As DataColumn, ByVal Value As String) As Object
+        If Value Is Nothing OrElse Not IsNumeric(Value) Then Return Value
+        If Column.DataType Is GetType(System.Int64) Then Return CLng(Value)
+        If Column.DataType Is GetType(System.Double) Then Return CDbl(Value)
+        Return Value
+    End Function
 End Module
