@@ -48,6 +48,8 @@ Partial Module modMain
 		Found = False
 		Dim StringCheck As String
 		Dim SelTitle As Boolean
+		Dim Backup_file As String = ""
+		Dim Merging As Boolean = False
 
 
 		wait.Show()
@@ -88,8 +90,13 @@ Partial Module modMain
 				StringCheck = RootDirectory & "\SetFiles\FS_Temp.fss"
 				' Backup taken before the local file is overwritten. For "C:\App\Set.fss" with Rnd
 				' giving 0.4567, Int(456.7 + 1) is 457 and the copy is "C:\App\Set457.fss", so the
-				' suffix falls between 1 and 1000.
-				FileCopy(modMain.FileSettings, Mid(FileSettings, 1, Len(FileSettings) - 4) & CStr(CInt(Int(1000 * Rnd() + 1))) & ".fss")
+				' suffix starts between 1 and 1000 and moves up past any backup already present.
+				j = CInt(Int(1000 * Rnd() + 1))
+				Do While System.IO.File.Exists(Mid(FileSettings, 1, Len(FileSettings) - 4) & j & ".fss")
+					j = j + 1
+				Loop
+				Backup_file = Mid(FileSettings, 1, Len(FileSettings) - 4) & j & ".fss"
+				FileCopy(modMain.FileSettings, Backup_file)
 				' Pass one copies the local record lines whose start names a known selection type
 				' into DorvitiaSet_Keep.fss.
 				FileOpen(8, FileSettings, OpenMode.Input)
@@ -116,10 +123,10 @@ Partial Module modMain
 							HeaderLine = False
 						End If
 						For i = 1 To UBound(VarSelRep)
-							' A line is kept when one of the keywords appears in its first 14
+							' A line is kept when one of the keywords appears in its first 15
 							' characters, so a keyword that shows up only later in the line, for
 							' example inside SelText, does not select it.
-							If InStr(Mid(CurLine, 1, 14), VarSelRep(i)) > 0 And HeaderLine = True Then
+							If InStr(Mid(CurLine, 1, 15), VarSelRep(i)) > 0 And HeaderLine = True Then
 								PrintLine(9, CurLine)
 								' Set when at least one local line was kept; pass three needs both
 								' this and dorvitiaFound to be True.
@@ -161,7 +168,7 @@ Partial Module modMain
 							HeaderLine = False
 						End If
 						For i = 1 To UBound(VarSelRep)
-							If InStr(Mid(CurLine, 1, 14), VarSelRep(i)) > 0 And HeaderLine = True Then
+							If InStr(Mid(CurLine, 1, 15), VarSelRep(i)) > 0 And HeaderLine = True Then
 								PrintLine(9, CurLine)
 								dorvitiaFound = True
 							End If
@@ -184,7 +191,7 @@ Partial Module modMain
 				' Pass three opens FileSettings for output, which empties it, and refills it with
 				' the kept local records followed by the shared records.
 				If dorvitiaFound = True And FoundDorvitiaKeep = True Then
-
+					Merging = True
 					FileOpen(9, modMain.FileSettings, OpenMode.Output)
 					FileOpen(8, StringCheck, OpenMode.Input)
 					FileOpen(13, FileNewF, OpenMode.Input)
@@ -258,6 +265,7 @@ Partial Module modMain
 					Loop
 					FileClose(8)
 					FileClose(9)
+					Merging = False
 				End If
 
 				' Runs after the merge attempt whether or not pass three wrote anything, as long
@@ -266,6 +274,10 @@ Partial Module modMain
 
 
 			Catch Ex As Exception
+				If Merging Then
+					FileClose(8, 9, 13)
+					FileCopy(Backup_file, FileSettings)
+				End If
 				MessageBox.Show(Ex.ToString)
 			End Try
 		End If
@@ -373,6 +385,9 @@ Partial Module modMain
 			End If
 
 
+		Finally
+			Report.Close()
+			Report.Dispose()
 		End Try
 	End Sub
 	''' <summary>
