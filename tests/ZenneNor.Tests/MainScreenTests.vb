@@ -268,4 +268,15 @@ Public Class MainScreenTests
         Assert.DoesNotContain("ACME", Xml)
         Assert.Contains("<Report_MyTitle>Orders</Report_MyTitle>", Xml)
     End Sub
+    <Fact>
+    Public Sub Process_ReadsTheWholeReport_WhenADetailReferenceLiesTenRowsBelow()
+        ' The Stock layout plus a detail reference 10 rows below the pivot: the widest span is 10.
+        Dim Layout As String = File.ReadAllText(FileSettings)
+        WriteSettings(FileSettings, {"DetailRowRef", "XXX", 14, 1, 5, "Far", "", "DetailPivot", 10, 5})
+        File.WriteAllText(FileSettings, Layout & File.ReadAllText(FileSettings))
+        OpenMainScreen()
+        OpenReport(StockReport, "stock.txt")
+        Assert.Empty(Click(Screen.cmdProcess))
+        Assert.Equal({"Warehouse,Code,Qty,Total,Far,", "NORTH,K-100,12,52,,", "NORTH,K-200,40,52,,"}, File.ReadAllLines(Out("ExcelOutput/" & StockName & ".csv")))
+    End Sub
 End Class
