@@ -1212,6 +1212,7 @@ Friend Class frmStart
             End If
 
         Catch
+            FileClose(6)
         End Try
         ' Reached whether the scan succeeded or not, since every stage above catches its own
         ' errors.
@@ -1608,6 +1609,7 @@ Friend Class frmStart
             CSV_HTMLBrowser = False
             HTMLBrowser = False
         Catch ex As Exception
+            fwait1.Close()
             MessageBox.Show(ex.ToString)
         End Try
 
@@ -1658,6 +1660,7 @@ Friend Class frmStart
             End If
             fwait1.Close()
         Catch ex As Exception
+            fwait1.Close()
             MessageBox.Show(ex.ToString)
         End Try
 
@@ -1701,6 +1704,7 @@ Friend Class frmStart
             End If
             fwait1.Close()
         Catch ex As Exception
+            fwait1.Close()
             MessageBox.Show(ex.ToString)
         End Try
 
@@ -1739,6 +1743,7 @@ Friend Class frmStart
             End If
             fwait1.Close()
         Catch ex As Exception
+            fwait1.Close()
             MessageBox.Show(ex.ToString)
         End Try
 
@@ -1800,6 +1805,7 @@ Friend Class frmStart
             End If
             fwait1.Close()
         Catch ex As Exception
+            fwait1.Close()
             MessageBox.Show(ex.ToString)
         Finally
         End Try
