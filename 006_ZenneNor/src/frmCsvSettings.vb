@@ -26,10 +26,9 @@ Partial Public Class frmCsvSettings
     ''' </summary>
     Dim DelimChr As String
     ''' <summary>
-    ''' Gate for saving, reordering and the view buttons. It is set True by a passed validation or
-    ''' by a grid selection in cmdSearchCriteria. It is reset to False by a failed check, by labels
-    ''' that cmdAddFields fills from the grid, or by any edit to the title, the labels or the
-    ''' delimiter.
+    ''' Gate for saving, reordering and the view buttons. It is set True only by a passed
+    ''' validation. It is reset to False by a failed check, by a grid selection that fills the
+    ''' labels or the identifier, or by any edit to the title, the labels or the delimiter.
     ''' </summary>
     Dim AddValues As Boolean
     Dim First30(30) As String
@@ -614,6 +613,7 @@ Partial Public Class frmCsvSettings
             End If
             fWait.Close()
         Catch excep As Exception
+            fWait.Close()
             MessageBox.Show(excep.ToString())
         Finally
         End Try
@@ -642,6 +642,7 @@ Partial Public Class frmCsvSettings
             fWait.Close()
             CSV_XMLBrowser = False
         Catch excep As Exception
+            fWait.Close()
             MessageBox.Show(excep.ToString())
         Finally
         End Try
@@ -668,6 +669,7 @@ Partial Public Class frmCsvSettings
             fWait.Close()
             CSV_HTMLBrowser = False
         Catch excep As Exception
+            fWait.Close()
             MessageBox.Show(excep.ToString())
         Finally
         End Try
@@ -697,6 +699,7 @@ Partial Public Class frmCsvSettings
             CSV_XMLBrowser = False
             XSLTExist = False
         Catch excep As Exception
+            fWait.Close()
             MessageBox.Show(excep.ToString())
         Finally
         End Try
@@ -795,10 +798,10 @@ Partial Public Class frmCsvSettings
                         Else
                             txtSearch.Text = Wselext
                         End If
+                        ' txtSearch has no TextChanged handler, so the new identifier clears the
+                        ' flag here until the next validation.
+                        AddValues = False
                     End If
-                    ' txtSearch has no TextChanged handler here, so changing the identifier alone
-                    ' never clears AddValues.
-                    AddValues = True
                 End If
             Else
                 MsgBox("Error: More than one row selected")
