@@ -286,7 +286,7 @@ Public Class frmAppendTable
         Me.Close()
     End Sub
 
-    Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
+    Private Sub frmAppendTable_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Try
             ds_fields.Dispose()
         Catch ex As Exception
