@@ -87,9 +87,9 @@ Public Class frmDbConnection
 
 
     ''' <summary>
-    ''' Frees the shared data set whenever the form raises Leave, and ignores any error.
+    ''' Frees the shared data set when the form closes, and ignores any error.
     ''' </summary>
-    Protected Overloads Overrides Sub OnLeave(ByVal e As System.EventArgs)
+    Private Sub frmDbConnection_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Try
             ds_connect.Dispose()
         Catch ex As Exception
