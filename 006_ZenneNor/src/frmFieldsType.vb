@@ -97,6 +97,7 @@ Public Class frmFieldsType
             ConnectionDb.Close()
 
         Catch ex As Exception
+            cmbTables.Items.Clear()
             MsgBox(ex.Message)
         Finally
             ConnectionDb.Close()
@@ -140,7 +141,7 @@ Public Class frmFieldsType
                 Exit Sub
             End If
 
-            Dim cmdText As String = "SELECT * FROM " & tableToGet
+            Dim cmdText As String = "SELECT * FROM [" & tableToGet & "]"
             Dim da As New OleDb.OleDbDataAdapter(cmdText, ConnectionDb)
             Dim ds As New DataSet
             'fill the table schema
@@ -241,7 +242,7 @@ Public Class frmFieldsType
         Me.Close()
     End Sub
 
-    Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
+    Private Sub frmFieldsType_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Try
             ds_fields.Dispose()
         Catch ex As Exception
