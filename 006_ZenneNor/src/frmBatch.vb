@@ -432,9 +432,9 @@ Public Class frmBatch
             PrintLine(9, "REM " & vbTab & "    CALL "".\bin\FS_CreateBatch.exe"" ""Batch_XML_01"" ""no"" C:\Program Files\Dorvitia Stream\ZenneNor\Deployment\TextReports\Archive"" - this command moves the input file to archive")
             PrintLine(9, "ECHO ON")
             PrintLine(9, "")
-            ' The relative .\bin and .\Batch paths in this script resolve against this fixed
-            ' folder. The detail scripts instead use absolute paths built from RootDirectory.
-            PrintLine(9, "CALL cd ""C:\Program Files\Dorvitia Stream\ZenneNor""")
+            ' The relative .\bin and .\Batch paths in this script resolve against RootDirectory,
+            ' the folder the detail scripts' absolute paths are built from.
+            PrintLine(9, "CALL cd """ & RootDirectory & """")
 
             ' The row count bounds the number of ordering passes. There can never be more
             ' distinct Sequence values than rows, so this many passes reach them all.
@@ -514,7 +514,7 @@ Public Class frmBatch
             PrintLine(11, "REM ZenneNor - Create and execute a batch")
             PrintLine(11, "ECHO ON")
             PrintLine(11, "")
-            PrintLine(11, "CALL cd ""C:\Program Files\Dorvitia Stream\ZenneNor""")
+            PrintLine(11, "CALL cd """ & RootDirectory & """")
 
             BatchNo = 0
             For Each BatchLine In BatchLines.Rows
@@ -571,7 +571,7 @@ Public Class frmBatch
             PrintLine(12, "REM ZenneNor - Create and execute a batch")
             PrintLine(12, "ECHO ON")
             PrintLine(12, "")
-            PrintLine(12, "CALL cd ""C:\Program Files\Dorvitia Stream\ZenneNor""")
+            PrintLine(12, "CALL cd """ & RootDirectory & """")
 
             BatchNo = 0
             For Each BatchLine In BatchLines.Rows
@@ -627,7 +627,7 @@ Public Class frmBatch
             PrintLine(7, "REM ZenneNor - Service Batch")
             PrintLine(7, "ECHO ON")
             PrintLine(7, "")
-            PrintLine(7, "CALL cd ""C:\Program Files\Dorvitia Stream\ZenneNor""")
+            PrintLine(7, "CALL cd """ & RootDirectory & """")
             PrintLine(7, "")
             PrintLine(7, "REM Use this batch to run Custom FSI Batches:")
             PrintLine(7, "CALL "".\Batch\Custom_Service_batch.bat""")
@@ -714,7 +714,7 @@ Public Class frmBatch
             PrintLine(15, "REM ZenneNor - Desktop Batch")
             PrintLine(15, "ECHO ON")
             PrintLine(15, "")
-            PrintLine(15, "CALL cd ""C:\Program Files\Dorvitia Stream\ZenneNor""")
+            PrintLine(15, "CALL cd """ & RootDirectory & """")
             PrintLine(15, "")
             PrintLine(15, "CALL "".\bin\FS_CreateBatch_Desktop.exe"" ""Desktop_Detail"" ")
             PrintLine(15, "CALL "".\Batch\BatchDetail\Desktop_Detail.bat""")
@@ -949,9 +949,9 @@ Public Class frmBatch
 
     End Sub
     ''' <summary>
-    ''' Disposes the three datasets when the form's Leave event is raised.
+    ''' Disposes the three datasets when the form closes.
     ''' </summary>
-    Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
+    Private Sub frmBatch_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         ds.Dispose()
         ds_connect.Dispose()
         ds_temp.Dispose()
