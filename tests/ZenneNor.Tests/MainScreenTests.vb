@@ -119,6 +119,15 @@ Public Class MainScreenTests
     End Sub
 
     <Fact>
+    Public Sub OpenReport_WithoutAnInputFilesFolder_LeavesTheChosenFileAsItWas()
+        ' A CRLF report is padded with blank lines, which only its copy in InputFiles may get.
+        Directory.Delete(Out("InputFiles"), True)
+        OpenMainScreen()
+        OpenReport(StockReport.Replace(vbLf, vbCrLf), "stock.txt")
+        Assert.Equal(StockReport.Replace(vbLf, vbCrLf), File.ReadAllText(Out("stock.txt")))
+    End Sub
+
+    <Fact>
     Public Sub Exports_WriteXmlHtmlStyleSheetCsvAndCrystalOutput()
         File.WriteAllText(Out("Crystal/CrystalReports/" & StockName & ".rpt"), "report design")
         OpenMainScreen()
@@ -246,6 +255,19 @@ Public Class MainScreenTests
         i = Menu(Of frmImport)("mImportSettings")
         Assert.Equal("This File does not have a correct format", Click(i.cmdImport, Out("other.fss")).Last())
         Assert.Equal(Merged, File.ReadAllLines(FileSettings))
+    End Sub
+
+    <Fact>
+    Public Sub Import_AFileWhoseRecordCannotBeRead_LeavesTheSettingsAsTheyWere()
+        File.WriteAllText(Out("other.fss"), Q("Title") & "," & Q("PAYROLL") & ",x,7,11,0," & Q("Pay") & "," & Q("") & "," & Q("") & ",0,0" & vbCrLf)
+        Dim Before As String = File.ReadAllText(FileSettings)
+        OpenMainScreen()
+        Dim i As frmImport = Menu(Of frmImport)("mImportSettings")
+        Assert.Equal("This File does not have a correct format", Click(i.cmdImport, Out("other.fss")).Last())
+        Assert.Equal(Before, File.ReadAllText(FileSettings))
+        Click(i.cmdClose)
+        Dim m As frmManagement = Menu(Of frmManagement)("mManagement")
+        Assert.Equal({"Stock ### ACME STOCK REPORT"}, m.cmbManagement.Items.Cast(Of String)().ToArray())
     End Sub
 
     <Fact>
