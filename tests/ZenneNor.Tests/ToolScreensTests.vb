@@ -82,6 +82,30 @@ Public Class ToolScreensTests
     End Sub
 
     <Fact>
+    Public Sub GenerateBatchWritesTheScriptsAgainAfterASequenceThatIsNotANumber()
+        File.WriteAllText(Root & "/Sales.xml", "<Settings_XML/>")
+        FormTest.RunAnswering(
+            Sub()
+                Dim f As New ZenneNor.frmBatch
+                f.Show()
+                f.cmbListVal.Text = "Z10Batch"
+                f.txtInputFolder.Text = Root & "/In"
+                f.txtOutputFolder.Text = Root & "/Out"
+                f.txtSettings.Text = Root & "/Sales.xml"
+                f.txtSeq.Text = ""
+                f.CheckActive.Checked = True
+                f.cmbOutputType.Text = "XML"
+                f.txtInputFile.Text = "a.txt"
+                f.cmdAddLine.PerformClick()
+                f.cmdSave.PerformClick()
+                f.txtSeq.Text = "1"
+                f.cmdSave.PerformClick()
+                f.Close()
+            End Sub, MsgBoxResult.Ok, MsgBoxResult.Ok, MsgBoxResult.Yes)
+        Assert.Contains("CALL "".\Batch\BatchDetail\Z10Batch.bat""", File.ReadAllLines(Root & "/Batch/Main_Batch.bat"))
+    End Sub
+
+    <Fact>
     Public Sub GenerateBatchRefusesALineWithoutOutputType()
         Dim lines As Integer = -1
         Dim said As List(Of String) = FormTest.RunAnswering(
@@ -125,6 +149,25 @@ Public Class ToolScreensTests
                      page.ItemArray.Select(Function(v) CStr(v)).ToArray())
         Assert.Contains("CALL """ & Root & "\bin\FS_FilesList.exe"" ""Z10Page"" """ & Root & "/Web\Z10Page.html""",
                         File.ReadAllLines(Root & "/Batch/Web_Files.bat"))
+    End Sub
+
+    <Fact>
+    Public Sub HtmlInterfaceSavesAPageIntoAnEmptyPagesFile()
+        File.WriteAllText(Root & "/SetFiles/HtmlPages.xml", "<FS_HTMLPages />")
+        FormTest.RunAnswering(
+            Sub()
+                Dim f As New ZenneNor.frmWeb
+                f.Show()
+                f.cmbListVal.Text = "Z10Page"
+                f.txtPagePath.Text = Root & "/Web"
+                f.txtFilesFolder.Text = Root & "/Out"
+                f.txtPath.Text = Root & "/Out"
+                f.txtSeq.Text = "1"
+                f.cmdAddLine.PerformClick()
+                f.cmdSave.PerformClick()
+                f.Close()
+            End Sub)
+        Assert.Equal("Z10Page", Table(Root & "/SetFiles/HtmlPages.xml", "PageLines").Rows.Cast(Of DataRow)().Single()(1))
     End Sub
 
     <Fact>
