@@ -355,6 +355,7 @@ Partial Module Module1
 		XMLFileOutputDTD = RootDirectory & "\InputFiles\" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & RndVal & ".dtd"
 		DTDFileOutput_Fin = FSOutput & "\" & Trim(CleanFileName("Delimited_" & STV(1).selLabel)) & ".dtd"
 		FileOpen(13, XMLFileOutputDTD, OpenMode.Output)
+		Try
 		PrintLine(13, "<!ELEMENT report (subreport+)>")
 		PrintLine(13, Space(3) & "<!ELEMENT subreport (detail_labels?,detail_values+)>")
 		Print(13, Space(6) & "<!ELEMENT detail_labels (")
@@ -377,7 +378,9 @@ Partial Module Module1
 			PrintLine(13, Space(9) & "<!ELEMENT " & BlankOff(DFields(UBound2)) & " (#PCDATA)>")
 			PrintLine(13, Space(9) & "<!ATTLIST " & BlankOff(DFields(UBound2)) & " id ID #IMPLIED>")
 		Next
+		Finally
 		FileClose(13)
+		End Try
 		Try
 			FileCopy(XMLFileOutputDTD, DTDFileOutput_Fin)
 			Kill(XMLFileOutputDTD)
