@@ -22,7 +22,7 @@ Partial Module Module1
 
         ' Same role for headers: largest and smallest row offset, each capped at zero on its side,
         ' relative to the header pivot row. HeaderPivot entries contribute to them as well as
-        ' HeaderRef entries.
+        ' HeaderRef entries, and a negative DetailRowRef lowers HeadRefNonZero too.
         Dim HeadRefRows, HeadRefNonZero As Short
         Dim HeaderPivotStatus, DetailPivotStatus, FooterStatus, DetailLabels As Boolean
         HeadRefRows = 0
@@ -99,10 +99,9 @@ Partial Module Module1
                 ReDim Preserve HeadPiv(UBound(HeadPiv) + 1)
                 HeadPiv(UBound(HeadPiv)) = ST(i)
                 DetailPivotStatus = True
-                ' ListOfValues is emptied for every DetailPivot entry, while CreateListOfValues
-                ' runs only when the first entry has a ListName, so a second DetailPivot entry
-                ' empties that list again.
-                ReDim ListOfValues(0)
+                ' ListOfValues is reset, and filled by CreateListOfValues when it has a ListName,
+                ' only for the first DetailPivot entry, so a later entry keeps that list.
+                If UBound(HeadPiv) = 1 Then ReDim ListOfValues(0)
                 If ST(i).ListName <> "" And UBound(HeadPiv) = 1 Then
                     CreateListOfValues(ST(i).ListName)
                 End If
@@ -118,6 +117,9 @@ Partial Module Module1
 
                 If ST(i).RefRows > DstLstRefRows Then
                     DstLstRefRows = ST(i).RefRows
+                End If
+                If ST(i).RefRows < HeadRefNonZero Then
+                    HeadRefNonZero = ST(i).RefRows
                 End If
 
                 ReDim Preserve DtlLstCols(UBound(DtlLstCols) + 1)
