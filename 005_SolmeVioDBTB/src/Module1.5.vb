@@ -31,7 +31,7 @@ Partial Module Module1
                 End If
                 If ST(SRec).SelType = "HeaderRef" Then HeaderExist = True
                 If ST(SRec).SelType = "DetailColumn" Then DetailExist = True
-                If ST(SRec).SelType = "DetalilRowRef" Then MappingExist = True
+                If ST(SRec).SelType = "DetailRowRef" Then MappingExist = True : DetailExist = True
                 If ST(SRec).SelType = "FooterRef" Then FooterExist = True
             Next
 
