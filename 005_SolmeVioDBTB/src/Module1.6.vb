@@ -131,9 +131,9 @@ Partial Module Module1
                 ReDim Preserve Det(UBound(Det) + 1)
                 Det(UBound(Det)) = ST(I)
                 DetailsColGotIt = True
-                ' ListOfValues is reset to one empty slot for every DetailPivot, and
-                ' CreateListOfValues is called only when the first DetailPivot names a list.
-                ReDim ListOfValues(0)
+                ' ListOfValues is reset to one empty slot, and CreateListOfValues called when it
+                ' names a list, only for the first DetailPivot, so a later one keeps that list.
+                If UBound(Det) = 1 Then ReDim ListOfValues(0)
                 If Not ST(I).ListName = "" And UBound(Det) = 1 Then
                     CreateListOfValues(ST(I).ListName)
                 End If
