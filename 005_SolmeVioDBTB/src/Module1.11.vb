@@ -688,6 +688,7 @@ Partial Module Module1
 
             command2.Connection.Open()
             intRecordsAffected = command2.ExecuteNonQuery()
+            command2.Connection.Close()
         Catch sqlexc As Exception
 
             If GenerateLog Then
@@ -722,6 +723,7 @@ Partial Module Module1
                 sql_cmd2 = "CREATE UNIQUE INDEX FS_Index ON " & New_Rec & " ( " & dupl_mt & " );"
                 command3.CommandText = sql_cmd2
                 intRecordsAffected = command3.ExecuteNonQuery()
+                command3.Connection.Close()
 
             Catch sqlexc As Exception
 
@@ -1094,6 +1096,7 @@ Partial Module Module1
                 FileClose(12)
             End If
         End If
+        command1.Connection.Close()
         Db_Connection.Close()
     End Sub
 
