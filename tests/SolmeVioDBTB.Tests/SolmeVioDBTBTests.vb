@@ -32,6 +32,8 @@ Public Class SolmeVioDBTBTests
         SolmeVio_DB_TB.Module1.FSI_Parameters = SolmeVio_DB_TB.Module1.RootDirectory & "\SetFiles\FSI_Parameters.xml"
         SolmeVio_DB_TB.Module1.GenerateLog = True
         SolmeVio_DB_TB.Module1.YearRepVar = Now.Year
+        ' Main_Run adds the layout's rows to a module data set, which keeps those of earlier runs.
+        CType(GetType(SolmeVio_DB_TB.Module1).GetField("ds_set", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), DataSet).Clear()
     End Sub
 
     Private Function TableType() As String
@@ -57,31 +59,45 @@ Public Class SolmeVioDBTBTests
         ds.WriteXml(f)
     End Sub
 
-    ' The layout as ZenneNor saves it (Settings_Row, 13 columns read by position).
-    Private Sub WriteSettings()
+    ' The layout as ZenneNor saves it (Settings_Row, 13 columns read by position; Ord_Nbr is the CSV
+    ' column); extra rows start at Sel_Type.
+    Private Sub WriteSettings(ParamArray extra As Object()())
         Dim t As DataTable = SettingsTable()
         Dim title As String = "TB005 STOCK REPORT"
         t.Rows.Add(title, "Stock", "Title", title, 1, 1, 18, 0, "Stock", "", "", 0, 0)
         t.Rows.Add(title, "Stock", "HeaderPivot", "Region:", 2, 1, 7, 0, "", "", "", 0, 0)
         t.Rows.Add(title, "Stock", "HeaderRef", "NORTH", 2, 9, 10, 0, "Region", "", "", 0, 1)
         t.Rows.Add(title, "Stock", "DetailPivot", "LN", 4, 1, 2, 0, "", "", "", 0, 0)
-        t.Rows.Add(title, "Stock", "DetailColumn", "A100", 4, 6, 4, 0, "Code", "", "", 0, 1)
-        t.Rows.Add(title, "Stock", "DetailColumn", "12", 4, 10, 6, 0, "Qty", "", "", 0, 2)
-        t.Rows.Add(title, "Stock", "DetailColumn", "150.50", 4, 16, 9, 0, "Amount", "", "", 0, 3)
+        t.Rows.Add(title, "Stock", "DetailColumn", "A100", 4, 6, 4, 0, "Code", "", "", 0, 2)
+        t.Rows.Add(title, "Stock", "DetailColumn", "12", 4, 10, 6, 0, "Qty", "", "", 0, 3)
+        t.Rows.Add(title, "Stock", "DetailColumn", "150.50", 4, 16, 9, 0, "Amount", "", "", 0, 4)
+        For Each r As Object() In extra
+            t.Rows.Add(New Object() {title, "Stock"}.Concat(r).ToArray())
+        Next
         t.DataSet.WriteXml(InDir & "/TB005_Settings.xml")
     End Sub
 
-    ' Writes the report (one LN line per item) and runs the conversion as the batch line does.
-    Private Sub RunConversion(outputType As String, connection As String, ParamArray items() As String)
-        Dim text As String = "TB005 STOCK REPORT" & vbCrLf & "Region: NORTH" & vbCrLf & "ITEM CODE   QTY   AMOUNT" & vbCrLf
+    ' The labels line and one LN line per item.
+    Private Function ItemLines(ParamArray items() As String) As String
+        Dim text As String = "ITEM CODE   QTY   AMOUNT" & vbCrLf
         For Each item As String In items
             Dim v() As String = item.Split(" "c)
             text &= "LN   " & v(0).PadRight(4) & v(1).PadLeft(6) & v(2).PadLeft(9) & vbCrLf
         Next
+        Return text
+    End Function
+
+    ' Writes the report (one LN line per item) and runs the conversion as the batch line does.
+    Private Sub RunConversion(outputType As String, connection As String, ParamArray items() As String)
+        RunReport("TB005 STOCK REPORT" & vbCrLf & "Region: NORTH" & vbCrLf & ItemLines(items), outputType, connection)
+    End Sub
+
+    ' Arguments 8 and 9 are DelInput or MoveInput and the archive folder.
+    Private Sub RunReport(text As String, outputType As String, connection As String, Optional move As String = "", Optional archive As String = "")
         File.WriteAllText(InDir & "/tb005_stock.txt", text)
         ' Older than 10 minutes: the in-use wait of Main_Run is not needed.
         File.SetLastWriteTime(InDir & "/tb005_stock.txt", Now.AddHours(-1))
-        SolmeVio_DB_TB.Module1.Main_Run({outputType, InDir & "\tb005_stock.txt", InDir & "/TB005_Settings.xml", OutDir, "", "", "", connection, "", ""})
+        SolmeVio_DB_TB.Module1.Main_Run({outputType, InDir & "\tb005_stock.txt", InDir & "/TB005_Settings.xml", OutDir, "", "", "", connection, move, archive})
     End Sub
 
     Private Function Query(sql As String) As DataTable
@@ -153,6 +169,34 @@ Public Class SolmeVioDBTBTests
         File.Delete(OutDir & "/TB005 STOCK REPORT Stock.xml")
         RunConversion("XML", " ", "A100 12 150.50")
         Assert.False(File.Exists(OutDir & "/TB005 STOCK REPORT Stock.xml"))
+    End Sub
+
+    ' A header reference 10 lines below its pivot makes the window span 30 lines.
+    <Fact>
+    Public Sub HeaderReferenceTenLinesBelowItsPivotKeepsEveryDetailRow()
+        WriteSettings({"HeaderRef", "SMITH", 12, 10, 5, 0, "Manager", "", "", 10, 5})
+        RunReport("TB005 STOCK REPORT" & vbCrLf & "Region: NORTH" & vbCrLf & String.Concat(Enumerable.Repeat(vbCrLf, 9)) & "Manager: SMITH" & vbCrLf &
+                  ItemLines("A100 12 150.50", "B200 3 20.00"), "XML", Code)
+        Assert.Equal({"NORTH|SMITH|A100|12|150.5", "NORTH|SMITH|B200|3|20"},
+                     Rows("SELECT [Region],[Manager],[Code],[Qty],[Amount] FROM " & Table & " ORDER BY [Code]"))
+    End Sub
+
+    <Fact>
+    Public Sub MoveInputWithoutAnArchiveFolderKeepsTheReport()
+        If Directory.Exists("/tmp/tb005_noarch") Then Directory.Delete("/tmp/tb005_noarch", True)
+        RunReport("TB005 STOCK REPORT" & vbCrLf & "Region: NORTH" & vbCrLf & ItemLines("A100 12 150.50"), "XML", Code, "MoveInput", "/tmp/tb005_noarch")
+        Assert.True(File.Exists(InDir & "/tb005_stock.txt"))
+    End Sub
+
+    ' The Items line sits above TOTAL in the first group only.
+    <Fact>
+    Public Sub MissingLineAboveAFooterLeavesItsFieldEmpty()
+        WriteSettings({"FooterPivot", "TOTAL", 6, 1, 5, 0, "", "", "", 0, 0}, {"FooterRef", "1", 5, 8, 3, 0, "Items", "", "", -1, 5},
+                      {"FooterRef", "12", 6, 8, 4, 0, "Total", "", "", 0, 6})
+        RunReport("TB005 STOCK REPORT" & vbCrLf & "Region: NORTH" & vbCrLf & ItemLines("A100 12 150.50") & "Items: 1" & vbCrLf & "TOTAL  12" & vbCrLf &
+                  "Region: SOUTH" & vbCrLf & ItemLines("B200 3 20.00") & "TOTAL  3" & vbCrLf, "CSV", Code)
+        Assert.Equal({"Region,Code,Qty,Amount,Items,Total", "NORTH,A100,12,150.50,1,12", "SOUTH,B200,3,20.00,,3"},
+                     File.ReadAllLines(OutDir & "/TB005 STOCK REPORT Stock.csv"))
     End Sub
 
     ' A delimited export whose File Identifier is the heading right above its labels line.
