@@ -9,7 +9,8 @@ for root in "/Dorvitia Stream/ZenneNor" "/Dorvitia Stream/Dorvitia Stream Integr
   for d in bin SetFiles Log InputFiles Batch/BatchDetail Batch/BatchDB Batch/BatchTB DataType/DatasetType DataType/TableType; do
     mkdir -p "$root/$d"
   done
-  for p in 0*/src/bin/Release/net48; do
+  for p in FS_CreateBatchTB DorvaDex SolmeVio_DB FS_Email SolmeVio_DB_TB ZenneNor SolmeVio FS_FilesList; do
+    p="$p/bin/Release/net48"
     cp -f "$p"/*.exe "$root/bin/"
     cp -f "$p"/*.dll "$p"/*.exe.config "$root/bin/" 2>/dev/null || true
   done
