@@ -96,14 +96,12 @@ Public Class Service1
     Private Sub Timer1_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles Timer1.Elapsed
 
         Dim strFile As String
-        Dim Process As Integer
+        Dim ProcessId As Integer
 
         ' Any exception in a tick is caught and discarded, so the timer keeps firing and the next
         ' tick tries again.
         Try
-            Dim Pathway As String = 38
-            ' CInt turns the stored number back into the folder value GetFolderPath expects.
-            Pathway = System.Environment.GetFolderPath(CInt(Pathway))
+            Dim Pathway As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ProgramFiles)
 
             '_-_-_-_-_-_-_-_Trying to Remove Old Files_-_-_-_-_-_-_-_-_
 
@@ -122,8 +120,8 @@ Public Class Service1
 
                 ' The difference is in whole hours, so a marker last written 4 hours ago gives 4
                 ' and is deleted, while one at 3 hours stays.
-                Dim days As Long = DateDiff(DateInterval.Hour, oFile.LastWriteTime, Now())
-                If days > 3 Then
+                Dim hours As Long = DateDiff(DateInterval.Hour, oFile.LastWriteTime, Now())
+                If hours > 3 Then
                     Try
                         Kill(strFile)
                     Catch ex As Exception
@@ -147,7 +145,7 @@ Public Class Service1
             ' spaces and hidden by AppWinStyle.Hide; with 3 or more nothing starts.
             If Num < 3 Then
                 '_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_-_
-                Process = Shell("""" & Working_Path & "\Batch\Batch_FS_Service.bat" & """", AppWinStyle.Hide)
+                ProcessId = Shell("""" & Working_Path & "\Batch\Batch_FS_Service.bat" & """", AppWinStyle.Hide)
 
             End If
 
