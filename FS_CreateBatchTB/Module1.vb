@@ -9,10 +9,8 @@ Module Module1
     Public ArchiveFolder As String
 
     Sub Main(ByVal CmdArgs() As String)
-        ' The number is converted to a folder identifier for GetFolderPath, and every other path
-        ' the tool uses is built under the folder it returns.
-        Prog_folder = 38
-        Prog_folder = Environment.GetFolderPath(Prog_folder)
+        ' Every other path the tool uses is built under the Program Files folder.
+        Prog_folder = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
         RootDirectory = Prog_folder & "\DorvaDex\DorvaDex Integration"
         XML_BatchList = RootDirectory & "\SetFiles\BatchList.xml"
         Dim bFile As String
@@ -53,7 +51,7 @@ Module Module1
         Dim Proc_process As System.Diagnostics.Process
         Dim GetProc() As System.Diagnostics.Process
         Dim NumProcFound As Integer
-        Dim tst As Object
+        Dim FilePattern As Object
         Dim bGo As Boolean = True
 
         Try ' Check if Programme is already running
@@ -91,8 +89,8 @@ Module Module1
                     ' Dir yields at most that one file and returns an empty string when it is
                     ' absent, which writes no line for the row.
                     If newRow.Item(0) = BatchName And InStr(newRow.Item(2), "*") = 0 Then
-                        tst = newRow.Item(6) & "\" & newRow.Item(2)
-                        Dim filenm As Object = Dir(tst)
+                        FilePattern = newRow.Item(6) & "\" & newRow.Item(2)
+                        Dim filenm As Object = Dir(FilePattern)
                         ' Each pass writes one command for the current file name, with every
                         ' argument wrapped in double quotes and followed by a space.
                         Do While filenm <> ""
@@ -118,7 +116,7 @@ Module Module1
                             ' command.
                             PrintLine(5, "")
                             ' Dir without arguments returns the next match for the pattern given
-                            ' to Dir(tst), and an empty string once none remain, which ends the
+                            ' to Dir(FilePattern), and an empty string once none remain, which ends the
                             ' loop.
                             filenm = Dir()
                         Loop
@@ -128,8 +126,8 @@ Module Module1
                     ' command line. For example, a pattern matching three files writes three
                     ' lines.
                     If newRow.Item(0) = BatchName And InStr(newRow.Item(2), "*") > 0 Then      ' Wildcard file name
-                        tst = newRow.Item(6) & "\" & newRow.Item(2)
-                        Dim filenm As Object = Dir(tst)
+                        FilePattern = newRow.Item(6) & "\" & newRow.Item(2)
+                        Dim filenm As Object = Dir(FilePattern)
                         Do While filenm <> ""
                             Print(5, """" & RootDirectory & "\bin\SolmeVio_DB_TB.exe"" ")       '1
                             Print(5, """" & newRow.Item(1) & """ ")                                '2
