@@ -56,12 +56,7 @@ Module Module1
     ''' </summary>
     Sub Main(ByVal CmdArgs() As String)
 
-        Prog_folder = 38
-        '
-        ' Program Files:  38
-        '
-        '
-        Prog_folder = System.Environment.GetFolderPath(Prog_folder)
+        Prog_folder = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ProgramFiles)
         ' The special-folder path is fetched first, because every later path is built on this
         ' root.
         RootDirectory = Prog_folder & "\Dorvitia Stream\Dorvitia Stream Integration"
@@ -70,25 +65,23 @@ Module Module1
         '
         Dim InputDir_Params As String
         '
-        Dim hh As Integer = 1 + System.DateTime.Now.Millisecond
-        ' ff becomes the numeric suffix of the temporary file names. For example, 499 ms gives hh
+        Dim TimeSeed As Integer = 1 + System.DateTime.Now.Millisecond
+        ' FileSuffix becomes the numeric suffix of the temporary file names. For example, 499 ms gives TimeSeed
         ' = 500; minute 9, second 19 and Rnd 0.5 then give Int(500 * 10 * 20 * 1.5) = 150000, so
         ' the listing is Dir_Files_List_150000.txt. The largest product, 1000 * 60 * 60 * 2, still
         ' fits in an Integer.
-        Dim ff As Integer
+        Dim FileSuffix As Integer
         '
-        Dim ti As String
+        Dim PageKey As String
         '
         Dim dt_statup As Date
         ' dt ends up holding the newest LastWriteTime among all listed files, and dt_statup holds
         ' the existing page's LastWriteTime; the page is rewritten only when dt is later.
         Dim dt As Date
         '
-        Dim dp As String    '  Date Parameter
-        '
         Dim PageOpen As Boolean = False
         '
-        ff = Int(hh * (System.DateTime.Now.Minute + 1) * (System.DateTime.Now.Second + 1) * (Rnd() + 1))
+        FileSuffix = Int(TimeSeed * (System.DateTime.Now.Minute + 1) * (System.DateTime.Now.Second + 1) * (Rnd() + 1))
         '
         StartupFile = RootDirectory & "\SetFiles\HtmlPages.xml"
         '
@@ -98,7 +91,7 @@ Module Module1
                 ' An empty page key ends the program at once; a non-empty key is matched against
                 ' column 1 of PageLines.
                 If CmdArgs(0) <> "" Then
-                    ti = CmdArgs(0)
+                    PageKey = CmdArgs(0)
                 Else
                     Exit Sub
                 End If
@@ -177,14 +170,14 @@ Module Module1
             '
             PagesListRow = PagesList.NewRow
             '
-            DirFile = RootDirectory & "\InputFiles\Dir_Files_List_" & ff & ".txt"
-            DirFileXML = "Files_List_" & ff & ".xml"
+            DirFile = RootDirectory & "\InputFiles\Dir_Files_List_" & FileSuffix & ".txt"
+            DirFileXML = "Files_List_" & FileSuffix & ".xml"
             '
             Dim Parameter_Val As Boolean = False
             '
             For Each PagesListRow In PagesList.Rows
                 '
-                If PagesListRow.Item(1) = ti Then
+                If PagesListRow.Item(1) = PageKey Then
                     ' The key is checked before the listing file is opened, so an unmatched key
                     ' creates no temporary files.
                     Parameter_Val = True
@@ -207,7 +200,7 @@ Module Module1
                     '
                     '  READ RECORD BY RECORD
                     '
-                    If PagesListRow.Item(1) = ti Then
+                    If PagesListRow.Item(1) = PageKey Then
                         '
                         '  TITLE PAGE
                         '
