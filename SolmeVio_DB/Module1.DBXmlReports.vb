@@ -79,7 +79,7 @@ Partial Module Module1
         Dim tmp_str As String
         Dim dr6 As DataRow
         Dim strSQL As String
-        Dim strDelete As String
+        Dim strStoreSQL As String
         Dim dt6 As DataTable
         Dim file_array() As String
         Dim Field1, Field2, Field3, Field4, Field5, Field6 As String
@@ -216,8 +216,8 @@ Partial Module Module1
 
             ' OleDb parameters are positional, so the array order below must match the ? order
             ' exactly, with doc_name and doc_nbr repeated at the end for the WHERE clause.
-            strDelete = "UPDATE " & tablename & " SET [fs_date] = ?, [doc_name] = ?, [doc_nbr] = ?, [addr_code] = ?, [file_load] = ?, [fs_field1] = ?, [fs_field2] = ?, [fs_field3] = ?, [fs_field4] = ?, [fs_field5] = ? WHERE [doc_name] = ? " & "and [doc_nbr] = ?"
-            cm.CommandText = strDelete
+            strStoreSQL = "UPDATE " & tablename & " SET [fs_date] = ?, [doc_name] = ?, [doc_nbr] = ?, [addr_code] = ?, [file_load] = ?, [fs_field1] = ?, [fs_field2] = ?, [fs_field3] = ?, [fs_field4] = ?, [fs_field5] = ? WHERE [doc_name] = ? " & "and [doc_nbr] = ?"
+            cm.CommandText = strStoreSQL
             cm.Parameters.Clear()
             For Each par_value As String In New String() {CStr(Now()), short_file_name, c_doc_nbr, addr_code, fline_data, Field1, Field2, Field3, Field4, Field5, short_file_name, c_doc_nbr}
                 ' Appending an empty string turns unset fields into empty text rather than null
@@ -227,8 +227,8 @@ Partial Module Module1
             recs = cm.ExecuteNonQuery()
 
             If recs = 0 Then
-                strDelete = "INSERT INTO " & tablename & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[file_load],[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
-                cm.CommandText = strDelete
+                strStoreSQL = "INSERT INTO " & tablename & " ([fs_date],[doc_name],[doc_nbr],[addr_code],[file_load],[fs_field1],[fs_field2],[fs_field3],[fs_field4],[fs_field5]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
+                cm.CommandText = strStoreSQL
                 cm.Parameters.Clear()
                 For Each par_value As String In New String() {CStr(Now()), short_file_name, c_doc_nbr, addr_code, fline_data, Field1, Field2, Field3, Field4, Field5}
                     cm.Parameters.Add(New OleDbParameter("?", par_value & ""))
