@@ -195,7 +195,7 @@ Public Class frmBatch
         Dim Connections As DataTable = ds_connect.Tables("Connections")
         Dim dr_connect As DataRow = Connections.NewRow
 
-        Dim filter As MsgBoxResult
+        Dim answer As MsgBoxResult
         Dim batch_exist As Boolean
         Dim i As Integer
         Dim BatchDetail As String
@@ -310,9 +310,9 @@ Public Class frmBatch
             ' actually saved.
             fso = New System.IO.FileInfo(RootDirectory & "\Batch\BatchDetail\" & cmbListVal.Text & ".bat")
             If fso.Exists Then
-                filter = MsgBoxResult.No
-                filter = MsgBox("The batch " & cmbListVal.Text & " exits. Do you want to update it ?", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical)
-                If filter = MsgBoxResult.No Then
+                answer = MsgBoxResult.No
+                answer = MsgBox("The batch " & cmbListVal.Text & " exits. Do you want to update it ?", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical)
+                If answer = MsgBoxResult.No Then
                     Exit Sub
                 End If
             Else
@@ -773,10 +773,10 @@ Public Class frmBatch
     Private Sub cmdDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDelete.Click
 
         Try
-            Dim filter As MsgBoxResult
-            filter = MsgBoxResult.No
-            filter = MsgBox("Do you want to delete the batch " & cmbListVal.Text & " ?", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical)
-            If filter = MsgBoxResult.No Then
+            Dim answer As MsgBoxResult
+            answer = MsgBoxResult.No
+            answer = MsgBox("Do you want to delete the batch " & cmbListVal.Text & " ?", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical)
+            If answer = MsgBoxResult.No Then
                 Exit Sub
             End If
 
