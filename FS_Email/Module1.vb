@@ -10,7 +10,7 @@ Module Module1
             ' With no argument Arg stays Nothing, so the DirectoryInfo constructor throws and the
             ' empty Catch ends the program silently.
             If CmdArgs.Length >= 1 Then
-                Arg = CStr(CmdArgs(0))
+                Arg = CmdArgs(0)
             End If
 
             Dim dirEx As System.IO.DirectoryInfo
