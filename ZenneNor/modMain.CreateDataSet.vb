@@ -21,7 +21,6 @@ Partial Module modMain
     ''' </summary>
     Public Sub Create_DataSet()
 
-        Dim strPDFFile As String
         Dim xmlTxtReader As XmlTextReader = Nothing
         Dim bFound As Boolean, iDCount As Integer
         Dim strHead As String
@@ -51,8 +50,7 @@ Partial Module modMain
         Dim iList1, iList2 As Integer
         Dim sVarType As String
 
-        strPDFFile = "ffff"
-        file = New FileInfo(strPDFFile)
+        file = New FileInfo("ffff")
 
         ' Errors while building the type-file path are ignored, and strApplPath keeps whatever
         ' value it had reached, which may be empty.
