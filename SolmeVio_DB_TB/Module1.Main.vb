@@ -62,7 +62,7 @@ Partial Module Module1
     ''' The conversion itself, which Main runs once the licence check above has left ValidCopy set.
     ''' </summary>
     Sub Main_Run(ByVal CmdArgs() As String)
-        Dim Seconds_Start As Long
+        Dim DelayStep As Long
         Dim file_Settointegrate(50) As String
         Dim WindowDirectory As String
         Dim Movefile As String
@@ -334,12 +334,12 @@ Partial Module Module1
                     info = New System.IO.FileInfo(Input_filex)
                     Date_File = info.LastWriteTime()
                     If DateDiff(DateInterval.Minute, info.LastWriteTime, Now) < 10 And DateDiff(DateInterval.Minute, info.LastWriteTime, Now) > -10 Then
-                        Dim Seconds As Long
+                        Dim DelayCount As Long
                         ' The counting loop only spends time between two reads of LastWriteTime.
                         ' If the timestamp moved forward meanwhile, the report is still being
                         ' written and the run stops.
-                        For Seconds_Start = 1 To 1000000000
-                            Seconds = Seconds + 1
+                        For DelayStep = 1 To 1000000000
+                            DelayCount = DelayCount + 1
                         Next
                         info = New System.IO.FileInfo(Input_filex)
                         Date_File1 = info.LastWriteTime()
