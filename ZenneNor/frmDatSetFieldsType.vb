@@ -150,7 +150,7 @@ Public Class frmDatSetFieldsType
                         End If
                         myDataRow = newTable.NewRow
 
-                        myDataRow("Field") = CStr(myOrgColumn.ToString)
+                        myDataRow("Field") = myOrgColumn.ToString
 
                         myDataRow("Type") = CStr(myTypeString)
                         newTable.Rows.Add(myDataRow)
