@@ -182,8 +182,8 @@ Friend Class frmStart
 			' cmbTitles is a DropDownList filled only with "text###label" entries. For
 			' "INVOICES###Monthly", AppTitleY gets the text before ### ("INVOICES") and MyTitleY
 			' the text after it ("Monthly").
-			If Not CStr(cmbTitles.Text) = "" Then
-				AppTitleY = CStr(Mid(cmbTitles.Text, 1, VB.InStr(1, cmbTitles.Text, "###") - 1))
+			If Not cmbTitles.Text = "" Then
+				AppTitleY = Mid(cmbTitles.Text, 1, VB.InStr(1, cmbTitles.Text, "###") - 1)
 				MyTitleY = Mid(cmbTitles.Text, InStr(1, cmbTitles.Text, "###") + 3)
 			End If
 			'-- NOT ONLY ONE INSTANCE OF THIS FORM IS DISPLAYED ON SCREEN
@@ -460,8 +460,8 @@ Friend Class frmStart
             cmdPDF.Enabled = False
             cmdExcelCr.Enabled = False
             cmdWord.Enabled = False
-            If Not CStr(cmbTitles.Text) = "" Then
-                AppTitleY = CStr(Mid(cmbTitles.Text, 1, VB.InStr(1, cmbTitles.Text, "###") - 1))
+            If Not cmbTitles.Text = "" Then
+                AppTitleY = Mid(cmbTitles.Text, 1, VB.InStr(1, cmbTitles.Text, "###") - 1)
                 MyTitleY = Mid(cmbTitles.Text, InStr(1, cmbTitles.Text, "###") + 3)
             End If
             ' Same shared settings window as the other settings entries, only with NewSettingsVal
