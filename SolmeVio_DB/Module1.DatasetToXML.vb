@@ -61,19 +61,19 @@ Partial Module Module1
             outDtXML = ""
 
 
-            ' Chr(13) & Chr(10) ends every written line with a carriage return and line feed.
-            outDtXML = outDtXML & "<?xml version=""1.0"" standalone=""yes""?>" & Chr(13) & Chr(10)
-            outDtXML = outDtXML & "<report>" & Chr(13) & Chr(10)
+            ' vbCrLf ends every written line with a carriage return and line feed.
+            outDtXML = outDtXML & "<?xml version=""1.0"" standalone=""yes""?>" & vbCrLf
+            outDtXML = outDtXML & "<report>" & vbCrLf
             ' Each header row yields exactly one subreport, in table order, even when no detail or
             ' footer row matches it.
             For Each hRow In hTable.Rows
 
-                outDtXML = outDtXML & "     <subreport>" & Chr(13) & Chr(10)
+                outDtXML = outDtXML & "     <subreport>" & vbCrLf
 
                 ' Column 0 is the key that links a header to its detail and footer rows, so a
                 ' heading is written only when there is at least one column besides it.
                 If hTable.Columns.Count > 1 Then
-                    outDtXML = outDtXML & "          <heading>" & Chr(13) & Chr(10)
+                    outDtXML = outDtXML & "          <heading>" & vbCrLf
 
                     ' For every non-key column, a label element holding the column name is
                     ' written, followed by a value element; a column Total with value 5 gives
@@ -85,17 +85,17 @@ Partial Module Module1
                         outDtXML = outDtXML & "<" & hTable.Columns(iCount).ColumnName.ToString() & "_Lbl>"
                         outDtXML = outDtXML & hTable.Columns(iCount).ColumnName.ToString()
                         outDtXML = outDtXML & "</" & hTable.Columns(iCount).ColumnName.ToString() & "_Lbl>"
-                        outDtXML = outDtXML & Chr(13) & Chr(10)
+                        outDtXML = outDtXML & vbCrLf
 
                         outDtXML = outDtXML & Space(15)
                         outDtXML = outDtXML & "<" & hTable.Columns(iCount).ColumnName.ToString() & ">"
                         outDtXML = outDtXML & System.Security.SecurityElement.Escape(Convert.ToString(hRow(iCount)))
                         outDtXML = outDtXML & "</" & hTable.Columns(iCount).ColumnName.ToString() & ">"
-                        outDtXML = outDtXML & Chr(13) & Chr(10)
+                        outDtXML = outDtXML & vbCrLf
 
 
                     Next
-                    outDtXML = outDtXML & "          </heading>" & Chr(13) & Chr(10)
+                    outDtXML = outDtXML & "          </heading>" & vbCrLf
                 End If
 
                 ' This first pass only decides whether any detail row shares the header's key, and
@@ -105,7 +105,7 @@ Partial Module Module1
                     ' columns compare equal under Visual Basic rules.
                     If hRow(0) = dRow(0) Then
                         If dTable.Columns.Count > 1 Then
-                            outDtXML = outDtXML & "          <detail_labels>" & Chr(13) & Chr(10)
+                            outDtXML = outDtXML & "          <detail_labels>" & vbCrLf
 
                             ' The label loop starts at 1, so its block covers every detail column
                             ' except the key column.
@@ -116,9 +116,9 @@ Partial Module Module1
                                 outDtXML = outDtXML & "<" & dTable.Columns(iCount).ColumnName.ToString() & "_Lbl>"
                                 outDtXML = outDtXML & dTable.Columns(iCount).ColumnName.ToString()
                                 outDtXML = outDtXML & "</" & dTable.Columns(iCount).ColumnName.ToString() & "_Lbl>"
-                                outDtXML = outDtXML & Chr(13) & Chr(10)
+                                outDtXML = outDtXML & vbCrLf
                             Next
-                            outDtXML = outDtXML & "          </detail_labels>" & Chr(13) & Chr(10)
+                            outDtXML = outDtXML & "          </detail_labels>" & vbCrLf
                         End If
                         ' Exit For stops after the first match, so at most one label block appears
                         ' per subreport however many detail rows match.
@@ -132,7 +132,7 @@ Partial Module Module1
                 For Each dRow In dTable.Rows
                     If (hRow(0) = dRow(0)) Then
                         If dTable.Columns.Count > 1 Then
-                            outDtXML = outDtXML & "          <detail_values>" & Chr(13) & Chr(10)
+                            outDtXML = outDtXML & "          <detail_values>" & vbCrLf
 
                             For iCount = 1 To dTable.Columns.Count - 1
 
@@ -141,9 +141,9 @@ Partial Module Module1
                                 outDtXML = outDtXML & "<" & dTable.Columns(iCount).ColumnName.ToString() & ">"
                                 outDtXML = outDtXML & System.Security.SecurityElement.Escape(Convert.ToString(dRow(iCount)))
                                 outDtXML = outDtXML & "</" & dTable.Columns(iCount).ColumnName.ToString() & ">"
-                                outDtXML = outDtXML & Chr(13) & Chr(10)
+                                outDtXML = outDtXML & vbCrLf
                             Next
-                            outDtXML = outDtXML & "          </detail_values>" & Chr(13) & Chr(10)
+                            outDtXML = outDtXML & "          </detail_values>" & vbCrLf
                         End If
                     End If
                 Next
@@ -153,7 +153,7 @@ Partial Module Module1
                 For Each fRow In fTable.Rows
                     If hRow(0) = fRow(0) Then
                         If fTable.Columns.Count > 1 Then
-                            outDtXML = outDtXML & "          <footer>" & Chr(13) & Chr(10)
+                            outDtXML = outDtXML & "          <footer>" & vbCrLf
 
                             For iCount = 1 To fTable.Columns.Count - 1
 
@@ -162,21 +162,21 @@ Partial Module Module1
                                 outDtXML = outDtXML & "<" & fTable.Columns(iCount).ColumnName.ToString() & "_Lbl>"
                                 outDtXML = outDtXML & fTable.Columns(iCount).ColumnName.ToString()
                                 outDtXML = outDtXML & "</" & fTable.Columns(iCount).ColumnName.ToString() & "_Lbl>"
-                                outDtXML = outDtXML & Chr(13) & Chr(10)
+                                outDtXML = outDtXML & vbCrLf
 
                                 outDtXML = outDtXML & Space(15)
                                 outDtXML = outDtXML & "<" & fTable.Columns(iCount).ColumnName.ToString() & ">"
                                 outDtXML = outDtXML & System.Security.SecurityElement.Escape(Convert.ToString(fRow(iCount)))
                                 outDtXML = outDtXML & "</" & fTable.Columns(iCount).ColumnName.ToString() & ">"
-                                outDtXML = outDtXML & Chr(13) & Chr(10)
+                                outDtXML = outDtXML & vbCrLf
                             Next
-                            outDtXML = outDtXML & "          </footer>" & Chr(13) & Chr(10)
+                            outDtXML = outDtXML & "          </footer>" & vbCrLf
                         End If
                     End If
                 Next
-                outDtXML = outDtXML & "     </subreport>" & Chr(13) & Chr(10)
+                outDtXML = outDtXML & "     </subreport>" & vbCrLf
             Next
-            outDtXML = outDtXML & "</report>" & Chr(13) & Chr(10)
+            outDtXML = outDtXML & "</report>" & vbCrLf
             ' Assigning only here means a partly built report is never published.
             outDtXMLvar = outDtXML
 
