@@ -29,7 +29,7 @@ Partial Module Module1
             FileOpen(5, infile, OpenMode.Input)
             Do
                 TXLine = LineInput(5)
-                infileLoad += TXLine & Chr(13) & Chr(10)
+                infileLoad += TXLine & vbCrLf
 
             Loop Until EOF(5)
             FileClose(5)
@@ -37,7 +37,7 @@ Partial Module Module1
             FileOpen(3, outfile, OpenMode.Input)
             Do
                 TXLine = LineInput(3)
-                outfileLoad += TXLine & Chr(13) & Chr(10)
+                outfileLoad += TXLine & vbCrLf
 
             Loop Until EOF(3)
             FileClose(3)
