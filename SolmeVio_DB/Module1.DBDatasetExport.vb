@@ -31,7 +31,7 @@ Partial Module Module1
 
             Do
                 insfile = LineInput(5)
-                datafile = datafile & insfile & Chr(13) & Chr(10)
+                datafile = datafile & insfile & vbCrLf
             Loop Until EOF(5)
             FileClose(5)
 
@@ -45,7 +45,7 @@ Partial Module Module1
             FileOpen(3, outfile, OpenMode.Input)
             Do
                 insfile = LineInput(3)
-                x = x & insfile & Chr(13) & Chr(10)
+                x = x & insfile & vbCrLf
             Loop Until EOF(3)
             FileClose(3)
 
@@ -57,7 +57,7 @@ Partial Module Module1
 
                 Do
                     insfile = LineInput(3)
-                    dtXML = dtXML & insfile & Chr(13) & Chr(10)
+                    dtXML = dtXML & insfile & vbCrLf
                 Loop Until EOF(3)
                 FileClose(3)
             End If
@@ -346,7 +346,7 @@ Partial Module Module1
                         FileOpen(3, outfile, OpenMode.Input)
                         Do
                             insfile = LineInput(3)
-                            datafile = datafile & insfile & Chr(13) & Chr(10)
+                            datafile = datafile & insfile & vbCrLf
                         Loop Until EOF(3)
                         FileClose(3)
 
