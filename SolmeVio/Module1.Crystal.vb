@@ -297,7 +297,7 @@ Partial Module Module1
 
                         Do
                             New_Interim_File = LineInput(3)
-                            FInterim_Src = FInterim_Src & New_Interim_File & Chr(13) & Chr(10)
+                            FInterim_Src = FInterim_Src & New_Interim_File & vbCrLf
                         Loop Until EOF(3)
 
                         FileClose(3)
