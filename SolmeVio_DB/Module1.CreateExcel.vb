@@ -642,7 +642,6 @@ Partial Module Module1                                      'Last update: 8/14/2
                             'Totals *line* addition sections
                             TD_Arr(i) = Mid(Pro(2, PlusI + FP_Arr(i).RefRows), FP_Arr(i).SelCol, FP_Arr(i).SelLen)
                             ParseCellTx = Trim(TD_Arr(i))
-                            If WriteLeadingZeroes = "yes" Then
                                 If (Not IsDate(ParseCellTx)) And IsNumeric(ParseCellTx) _
                                And Left(ParseCellTx, 1) = "0" _
                                And Not Mid(ParseCellTx, 2, 1) = "," _
@@ -651,7 +650,6 @@ Partial Module Module1                                      'Last update: 8/14/2
                                And WriteLeadingZeroes = "yes" Then
                                     ParseCellTx = Chr(39) & ParseCellTx
                                 End If
-                            End If
                             If InStr(1, ParseCellTx, Chr(34), vbBinaryCompare) > 0 Then
                                 ParseCellTx = Replace(ParseCellTx, Chr(34), Chr(34) & Chr(34))
                             End If
