@@ -207,7 +207,7 @@ Partial Module modMain
                     For Each drc As DataColumn In dtih.Columns
                         For i = 0 To UBound(ST)
                             If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drh.Item(drc).ToString)
+                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drh.Item(drc).ToString, CsvSep)
                             End If
                         Next
                     Next
@@ -218,7 +218,7 @@ Partial Module modMain
                             For Each drc As DataColumn In dtid.Columns
                                 For i = 0 To UBound(ST)
                                     If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                        Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc).ToString)
+                                        Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc).ToString, CsvSep)
                                     End If
                                 Next
                             Next
@@ -230,7 +230,7 @@ Partial Module modMain
                                     For Each drc As DataColumn In dtif.Columns
                                         For i = 0 To UBound(ST)
                                             If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drf.Item(drc).ToString)
+                                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drf.Item(drc).ToString, CsvSep)
                                             End If
                                         Next
                                     Next
@@ -263,7 +263,7 @@ Partial Module modMain
                     For Each drc As DataColumn In dtid.Columns
                         For i = 0 To UBound(ST)
                             If drc.ColumnName = BlankOff(ST(i).selLabel) Then
-                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc).ToString)
+                                Headerlayout(ST(i).OrdNbr) = CsvFormat(drd.Item(drc).ToString, CsvSep)
                             End If
                         Next
                     Next
@@ -282,15 +282,13 @@ Partial Module modMain
     End Sub
     ''' <summary>
     ''' Prepares one value for CSV in three steps. Leading-zero protection comes first, then double
-    ''' quotes are doubled, then the value is wrapped in quotes if it holds a comma, the separator
-    ''' or a double quote. GetFSISetting
-    ''' is called on every use, so the parameter file is re-read for each value.
+    ''' quotes are doubled, then the value is wrapped in quotes if it holds a comma, sepstr (the
+    ''' separator Create_Excel_Dataset uses) or a double quote. GetFSISetting("LeadingZeroes") is
+    ''' called on every use, so the parameter file is re-read for each value.
     ''' </summary>
-    Public Function CsvFormat(ByVal vectstr As String) As String
+    Public Function CsvFormat(ByVal vectstr As String, ByVal sepstr As String) As String
         Dim dtstr, leadstr As String
         leadstr = GetFSISetting("LeadingZeroes")
-        Dim sepstr As String = GetFSISetting("CsvSep")
-        If sepstr = "" Then sepstr = ","
         ' Only runs when LeadingZeroes is "yes". An apostrophe is added in front of numeric,
         ' non-date text that starts with "0" but is not a decimal like "0.5" or "0,5" and is not
         ' "0" itself. For example, "00123" becomes "'00123".
@@ -302,8 +300,8 @@ Partial Module modMain
             ' An embedded quote is doubled, so He said "hi" becomes He said ""hi"".
             vectstr = Replace(vectstr, Chr(34), Chr(34) + Chr(34), 1, -1, CompareMethod.Binary)
         End If
-        ' The check is for a literal comma, the separator Create_Excel_Dataset uses, or a double
-        ' quote, so a value with quotes is both doubled and wrapped.
+        ' The check is for a literal comma, the separator, or a double quote, so a value with quotes
+        ' is both doubled and wrapped.
         If InStr(1, vectstr, ",", CompareMethod.Binary) > 0 Or InStr(1, vectstr, sepstr, CompareMethod.Binary) > 0 Or InStr(1, vectstr, Chr(34), CompareMethod.Binary) > 0 Then 'check Strings with commas
             vectstr = Chr(34) + vectstr + Chr(34)
         End If
