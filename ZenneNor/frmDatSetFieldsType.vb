@@ -44,7 +44,7 @@ Public Class frmDatSetFieldsType
     End Sub
 
     Private Sub cmdOpenDataset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOpenDataset.Click
-        OpenFileDialog1.ShowDialog()
+        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
 
         '----------------------------------------------------
         'this is how to get the name of whatever files or path
@@ -59,8 +59,8 @@ Public Class frmDatSetFieldsType
         Try
             ReadXmlSafe(orgDataSet, orgDataSetString)
             ' Mid from Len-3 takes the last four characters; for "a.xml" (length 5) it starts at 2
-            ' and gives ".xml". The comparison is case-sensitive. If the read throws, the empty
-            ' Catch lets execution carry on with the earlier FileNM.
+            ' and gives ".xml". The comparison is case-sensitive. If the read throws, the message
+            ' is shown and nothing else is done.
             If Mid(orgDataSetString, Len(orgDataSetString) - 3) = ".xml" Then
 
                 FileNM = Mid(orgDataSetString, InStrRev(Replace(orgDataSetString, "/", "\"), "\") + 1)
@@ -71,7 +71,8 @@ Public Class frmDatSetFieldsType
                 Exit Sub
             End If
         Catch ex As System.Exception
-
+            MsgBox(ex.Message)
+            Exit Sub
         End Try
         Dim licFile As String
 
@@ -207,12 +208,12 @@ Public Class frmDatSetFieldsType
                 End If
             Next
             typeDataSet.AcceptChanges()
-            MsgBox("The Dataset fields types have been saved")
             ' Writes to the same path that the open handler read the catalogue from, replacing its
             ' contents.
             typeDataSet.WriteXml(RootDirectory + "\DataType\DatasetType\DataSet_" + FileNM)
+            MsgBox("The Dataset fields types have been saved")
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 

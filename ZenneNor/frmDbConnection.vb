@@ -26,13 +26,19 @@ Public Class frmDbConnection
     Dim XML_Connection As String = RootDirectory + "\SetFiles\FSI_Connection.xml"
     Private Sub frmConnections_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            ' If the file is missing or unreadable, the message is shown and the list stays empty.
+            ' If the file is missing or unreadable, the message is shown and the list stays empty;
+            ' the Connections table is then made empty, so a first connection can be saved.
             ds_connect.ReadXml(XML_Connection)
             LoadCombo()
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-
+            If ds_connect.Tables("Connections") Is Nothing Then
+                Dim tblNew As DataTable = ds_connect.Tables.Add("Connections")
+                For Each colName As String In New String() {"Connection_Name", "Description", "Encrypted", "Connection_String"}
+                    tblNew.Columns.Add(colName, GetType(System.String))
+                Next
+            End If
         End Try
 
 

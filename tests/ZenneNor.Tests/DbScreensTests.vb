@@ -145,6 +145,61 @@ Public Class DbScreensTests
         Assert.Equal({"Code String", "Qty Double", "Day String"}, types.Tables("DataSetFile").Rows.Cast(Of DataRow).Select(Function(r) r("Field") & " " & r("Type")))
     End Sub
 
+    ' A cancelled dialog does nothing, and a file that is no dataset leaves the fields of the dataset opened before.
+    ' (Each dialog is answered in a run of its own: Mono shows the same dialog form again.)
+    <Fact>
+    Public Sub DatasetFieldTypesStayWhenTheDialogIsCancelledOrTheFileCannotBeRead()
+        Dim orders As String = MakeDataset("Orders.xml", "Code", GetType(String), "Qty", GetType(Integer))
+        File.WriteAllText(Root & "/Dataset/Broken.xml", "not a dataset")
+        Dim f As ZenneNor.frmDatSetFieldsType = Nothing
+        Dim said As New List(Of String)
+        For Each answer As String In {Nothing, orders, Root & "/Dataset/Broken.xml"}
+            said.AddRange(FormTest.RunAnswering(
+                Sub()
+                    If f Is Nothing Then f = New ZenneNor.frmDatSetFieldsType : f.Show()
+                    f.cmdOpenDataset.PerformClick()
+                End Sub, answer, MsgBoxResult.Ok))
+        Next
+        Dim shown As New List(Of String)
+        FormTest.RunOnUi(Sub()
+                             shown.Add(CStr(f.newTable.Rows.Count))
+                             f.Close()
+                         End Sub)
+        Assert.Equal(4, said.Count)
+        Assert.Equal({"2"}, shown)
+    End Sub
+
+    <Fact>
+    Public Sub DatasetFieldTypesSavedIntoAMissingFolderAreNotReportedAsSaved()
+        Dim orders As String = MakeDataset("Orders.xml", "Code", GetType(String))
+        Dim said As List(Of String) = FormTest.RunAnswering(
+            Sub()
+                Dim f As New ZenneNor.frmDatSetFieldsType
+                f.Show()
+                f.cmdOpenDataset.PerformClick()
+                Directory.Delete(Root & "/DataType/DatasetType")
+                f.cmdSave.PerformClick()
+                f.Close()
+            End Sub, orders, MsgBoxResult.Ok)
+        Assert.Equal(2, said.Count)
+        Assert.NotEqual("The Dataset fields types have been saved", said(1))
+    End Sub
+
+    <Fact>
+    Public Sub FirstConnectionIsSavedWhenTheConnectionsFileIsMissing()
+        Dim conn As String = MakeDatabase()
+        File.Delete(Root & "/SetFiles/FSI_Connection.xml")
+        Dim said As List(Of String) = FormTest.RunAnswering(
+            Sub()
+                Dim f As New ZenneNor.frmDbConnection
+                f.Show()
+                SaveConnection(f, "Shop", conn, False)
+                f.Close()
+            End Sub, MsgBoxResult.Ok, MsgBoxResult.Ok)
+        Assert.Equal(Saved, said.Last())
+        Assert.Equal(conn, Connection("Shop")("Connection_String"))
+    End Sub
+
     ' Through an encrypted connection saved by the connection screen, which this screen decrypts itself.
     <Fact>
     Public Sub TableFieldTypesAreSavedAndShownAgain()
