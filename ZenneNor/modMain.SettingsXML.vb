@@ -368,8 +368,8 @@ Partial Module modMain
 
             Do Until EOF(8)
                 ' Fields are read strictly in this fixed order. If the field count is not a
-                ' multiple of eleven, Input fails past the end, the Catch swallows it, and
-                ' no XML is written.
+                ' multiple of eleven, Input fails past the end, the Catch shows the error and
+                ' drops the rows read so far, and no XML is written.
                 Input(8, VarSTY.SelType)
                 Input(8, VarSTY.SelText)
                 Input(8, VarSTY.SelRow)
@@ -409,6 +409,8 @@ Partial Module modMain
 
         Catch exErr As Exception
             FileClose(8)
+            ds_set.Clear()
+            MessageBox.Show(exErr.ToString)
         End Try
     End Sub
 

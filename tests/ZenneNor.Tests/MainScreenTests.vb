@@ -271,6 +271,17 @@ Public Class MainScreenTests
     End Sub
 
     <Fact>
+    Public Sub SettingsXml_AfterARecordThatCannotBeRead_HoldsEachRecordOnce()
+        Dim Layout As String = File.ReadAllText(FileSettings)
+        File.AppendAllText(FileSettings, Q("DetailColumn") & "," & Q("XXX") & ",x,7,11,0," & Q("Bad") & "," & Q("") & "," & Q("") & ",0,5" & vbCrLf)
+        OpenMainScreen()
+        Assert.Single(Click(Menu(Of frmImport)("mImportSettings").cmdClose))
+        File.WriteAllText(FileSettings, Layout)
+        Assert.Empty(Click(Menu(Of frmImport)("mImportSettings").cmdClose))
+        Assert.Equal(8, System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(FS_Settings_XML), "<Settings_Row>").Count)
+    End Sub
+
+    <Fact>
     Public Sub Management_DeletesTheChosenLayoutOnYes_AndKeepsItOnNo()
         WriteSettings(FileSettings,
             {"Title", "ACME STOCK REPORT", 1, 1, 17, "Stock", "", "", 0, 0},
