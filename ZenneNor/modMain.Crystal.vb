@@ -350,8 +350,6 @@ Partial Module modMain
 				Settings = Report.ExportOptions
 				Settings.DestinationOptions = Options
 				Settings.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
-				' HtmlCr sets no format here, so its export uses whatever format the report's
-				' ExportOptions already hold.
 				If Crystal_Type = "PDF" Then
 					Settings.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
 					OpenCrystalOutput = True
@@ -364,6 +362,9 @@ Partial Module modMain
 				If Crystal_Type = "WordCr" Then
 					Settings.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
 					OpenCrystalOutput = True
+				End If
+				If Crystal_Type = "HtmlCr" Then
+					Settings.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.HTML40
 				End If
 
 

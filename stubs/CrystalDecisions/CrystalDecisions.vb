@@ -13,6 +13,7 @@ Namespace Global.CrystalDecisions.Shared
         WordForWindows = 3
         Excel = 4
         PortableDocFormat = 5
+        HTML40 = 7
     End Enum
 
     Public Class DiskFileDestinationOptions
