@@ -238,6 +238,13 @@ Partial Module Module1
 
 
         Catch ex As Exception
+            If GenerateLog Then
+                FileOpen(12, LogRuntime, OpenMode.Append, OpenAccess.ReadWrite)
+                PrintLine(12, "DB_XML_Reports")
+                PrintLine(12, Now)
+                PrintLine(12, ex.Message)
+                FileClose(12)
+            End If
         Finally
             FileClose(3)
             cm.Connection.Close()

@@ -180,6 +180,11 @@ Public Class SolmeVioDBTests
 
         Assert.Contains("DB_Export 2", File.ReadAllText(Root & "/Log/FSI_Runtime_DB.log"))
         Assert.Equal(0, Rows("SELECT * FROM fileslist").Rows.Count)
+
+        Files("Customer", "Invoice")
+        Convert(Args("XML", "NO_SUCH_CODE"))
+        Assert.Contains("DB_XML_Reports", File.ReadAllText(Root & "/Log/FSI_Runtime_DB.log"))
+        Assert.Equal(0, Rows("SELECT * FROM fsidoc").Rows.Count)
     End Sub
 
     ' A delimited export whose File Identifier is the heading right above its labels line.
