@@ -407,8 +407,8 @@ Partial Module Module1
                             objCommand1.Parameters.AddWithValue("where_doc_nbr", TNBR & "")
                             objCommand1.CommandText = CodeCode
                             ' cx receives the affected row count; the INSERT below runs only when the
-                            ' UPDATE matched no row. Errors from the UPDATE are logged, and those
-                            ' from the INSERT end in its empty Catch block.
+                            ' UPDATE matched no row. Errors from the UPDATE and from the INSERT are
+                            ' logged.
                             cx = objCommand1.ExecuteNonQuery()
                         Catch ex As Exception
                             If GenerateLog = True Then
@@ -447,7 +447,13 @@ Partial Module Module1
                             cx = objCommand1.ExecuteNonQuery()
 
                         Catch ex As Exception
-
+                            If GenerateLog = True Then
+                                FileOpen(12, LogRuntime, OpenMode.Append)
+                                PrintLine(12, "DB_Dataset_Export 4")
+                                PrintLine(12, Now)
+                                PrintLine(12, ex.Message)
+                                FileClose(12)
+                            End If
                         End Try
                         End If
                     End If
