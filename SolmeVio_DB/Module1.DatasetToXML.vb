@@ -22,8 +22,7 @@ Partial Module Module1
 
     ''' <summary>
     ''' Reads the data set at infiledt, builds the report as one string and stores it in
-    ''' outDtXMLvar; the empty Catch swallows every error, so callers get no signal of failure
-    ''' beyond an unchanged outDtXMLvar.
+    ''' outDtXMLvar. An error is passed on to the caller, and outDtXMLvar is then left unchanged.
     ''' </summary>
     Public Sub DATASET_to_XML(ByVal infiledt As String, ByVal outfiledt As String)
         Dim iCount As Integer
@@ -40,10 +39,12 @@ Partial Module Module1
         Try
         
             dataGrid1 = New DataSet("NewDataSet")
-            ' ReadXml fills the tables from the file, and the three tables looked up below must
-            ' exist in it; a missing one gives Nothing, NewRow then throws, and the Catch ends the
-            ' run.
+            ' ReadXml fills the tables from the file. A table with no rows leaves no element in a
+            ' file written without its schema, so a missing one of the three is added empty.
             dataGrid1.ReadXml(infiledt)
+            For Each tableName As String In New String() {"HeaderTable", "DetailTable", "FooterTable"}
+                If dataGrid1.Tables(tableName) Is Nothing Then dataGrid1.Tables.Add(tableName)
+            Next
 
             'set up tables
             hTable = dataGrid1.Tables("HeaderTable")
@@ -181,7 +182,7 @@ Partial Module Module1
             outDtXMLvar = outDtXML
 
         Catch errHanlde
-
+            Throw
         End Try
 
     End Sub

@@ -77,7 +77,7 @@ Public Class SolmeVioDBTests
     ''' Writes the report (last written an hour ago, so the in-use wait is skipped) and its
     ''' settings; the heading values get the labels given, the DetailPivot the row span given.
     ''' </summary>
-    Private Shared Sub Files(ByVal customerLabel As String, ByVal invoiceLabel As String, Optional ByVal detailRows As String = "0")
+    Private Shared Sub Files(ByVal customerLabel As String, ByVal invoiceLabel As String, Optional ByVal detailRows As String = "0", Optional ByVal footer As Boolean = True)
         File.WriteAllText(Root & "/in/sales.txt", Report)
         File.SetLastWriteTime(Root & "/in/sales.txt", Now.AddHours(-1))
         Dim t As DataTable = SettingsTable()
@@ -91,8 +91,10 @@ Public Class SolmeVioDBTests
         t.Rows.Add(key, "", "DetailColumn", "", "6", "11", "20", "0", "Description", "", "", "0", "4")
         t.Rows.Add(key, "", "DetailColumn", "", "6", "31", "5", "0", "Qty", "", "", "0", "5")
         t.Rows.Add(key, "", "DetailColumn", "", "6", "36", "11", "0", "Amount", "", "", "0", "6")
-        t.Rows.Add(key, "", "FooterPivot", "TOTAL", "9", "1", "5", "0", "", "", "", "0", "0")
-        t.Rows.Add(key, "", "FooterRef", "", "9", "36", "10", "0", "Total", "", "", "0", "7")
+        If footer Then
+            t.Rows.Add(key, "", "FooterPivot", "TOTAL", "9", "1", "5", "0", "", "", "", "0", "0")
+            t.Rows.Add(key, "", "FooterRef", "", "9", "36", "10", "0", "Total", "", "", "0", "7")
+        End If
         t.DataSet.WriteXml(Root & "/sales_settings.xml")
     End Sub
 
@@ -139,6 +141,21 @@ Public Class SolmeVioDBTests
         Assert.Equal({"INV-7", "ACME LTD", "DATASET"}, {r("doc_nbr"), r("addr_code"), r("load_type")})
         Assert.Contains("Gadget", CStr(r("file_dataset")))
         Assert.Equal(0, Rows("SELECT * FROM fileslist").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub XmlSavedAsANamedFileStoresTheReportOfEachDocument()
+        For Each footer As Boolean In {True, False}
+            Rows("DELETE FROM fsidoc")
+            Files("addr_code", "doc_nbr", "0", footer)
+            Convert("XML", Root & "\in\sales.txt", Root & "\sales_settings.xml", Root & "\out", "", "Save_As", "saved.xml", "FSI_DB")
+
+            Dim dt As DataTable = Rows("SELECT doc_nbr, file_load FROM fsidoc")
+            Assert.Equal(1, dt.Rows.Count)
+            Assert.Equal("INV-7", dt.Rows(0)("doc_nbr"))
+            Assert.Contains("<report>", CStr(dt.Rows(0)("file_load")))
+            Assert.Contains("<Description>Gadget</Description>", CStr(dt.Rows(0)("file_load")))
+        Next
     End Sub
 
     <Fact>
