@@ -160,13 +160,13 @@ Public Class DbScreensTests
                     f.cmdOpenDataset.PerformClick()
                 End Sub, answer, MsgBoxResult.Ok))
         Next
-        Dim shown As New List(Of String)
+        Dim shown As Integer
         FormTest.RunOnUi(Sub()
-                             shown.Add(CStr(f.newTable.Rows.Count))
+                             shown = f.newTable.Rows.Count
                              f.Close()
                          End Sub)
         Assert.Equal(4, said.Count)
-        Assert.Equal({"2"}, shown)
+        Assert.Equal(2, shown)
     End Sub
 
     <Fact>
